@@ -1,0 +1,52 @@
+Partial Class MainPageClient
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents MenuStrip1 As MenuStrip
+    Friend WithEvents GeneraleToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents DiagnosticaToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents EsciToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ImpostazioniCassaToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents NotifyIcon1 As NotifyIcon
+    Friend WithEvents ContextMenuStrip1 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents apriToolStripMenuItem1 As ToolStripMenuItem
+    Friend WithEvents EsciToolStripMenuItem1 As ToolStripMenuItem
+    Friend WithEvents labelTipoTitolo As Label
+    Friend WithEvents LabelTipoFiscale As Label
+    Friend WithEvents LabelTipoTermica As Label
+    Friend WithEvents LabelTipoDymo As Label
+    Friend WithEvents LabelProtocolloDymo As Label
+    Friend WithEvents LabelProtocolloTermica As Label
+    Friend WithEvents LabelProtocolloFiscale As Label
+    Friend WithEvents LabelProtocolloTitolo As Label
+    Friend WithEvents LabelNomeDymo As Label
+    Friend WithEvents LabelNomeTermica As Label
+    Friend WithEvents LabelNomeCassa As Label
+    Friend WithEvents LabelNomeTitolo As Label
+    Friend WithEvents DeleteCassaButton As Button
+    Friend WithEvents ConfigCassaButton As Button
+    Friend WithEvents AddCassaButton As Button
+    Friend WithEvents AddTermicaButton As Button
+    Friend WithEvents ConfigTermicaButton As Button
+    Friend WithEvents DeleteTermicaButton As Button
+    Friend WithEvents AddDymoButton As Button
+    Friend WithEvents ConfigDymo As Button
+    Friend WithEvents DeleteDymo As Button
+    Friend WithEvents TimerTermica As Timer
+    Friend WithEvents TimerCassa As Timer
+    Friend WithEvents TimerDymo As Timer
+    Friend WithEvents TimerInterfaccia As Timer
+    Friend WithEvents ConfigDymoButton As Button
+    Friend WithEvents DeleteDymoButton As Button
+    Friend WithEvents InfoToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents LabelTipoPos As Label
+    Friend WithEvents AddPosButton As Button
+    Friend WithEvents ConfigPosButton As Button
+    Friend WithEvents DeletePosButton As Button
+    Friend WithEvents LabelProtocolloPos As Label
+    Friend WithEvents LabelNomePos As Label
+    Friend WithEvents TimerPos As Timer
+    Friend WithEvents LabelTipoStampanteLdv As Label
+    Friend WithEvents LabelProtocolloZebra As Label
+    Friend WithEvents AddZebraButton As Button
+    Friend WithEvents ConfigZebraButton As Button
+End Class
