@@ -760,3 +760,16 @@ Public Class Documento
     Public Const TAX_RITENUTA As String = "TAX_RITENUTA"
 
 End Class
+
+''' <summary>
+''' The document kinds that the thermal printout lays out as invoices, delivery notes, quotes and
+''' orders, each on its TIPO_DOCUMENTO_ code.
+''' </summary>
+Public Enum tipi_docs
+    fatturaAccompagnatoria = Documento.TIPO_DOCUMENTO_FATT_PASS
+    fatturaImmediata = Documento.TIPO_DOCUMENTO_FATTURA
+    bolla = Documento.TIPO_DOCUMENTO_DDT
+    trasferimento = Documento.TIPO_DOCUMENTO_DDT_PASS
+    preventivo = Documento.TIPO_DOCUMENTO_PREVENTIVO
+    preordini = Documento.TIPO_DOCUMENTO_ORDINE
+End Enum

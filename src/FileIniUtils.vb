@@ -1,20 +1,6 @@
 Imports System.Runtime.InteropServices
 
 Public Module FileIniUtils
-    Private Declare Auto Function GetPrivateProfileString Lib "kernel32.dll" _
-                                                         (ByVal lpApplicationName As String,
-                                                          ByVal lpKeyName As String,
-                                                          ByVal lpDefault As String,
-                                                          ByVal lpReturnedString As String,
-                                                          ByVal nSize As Integer,
-                                                          ByVal lpFileName As String) _
-                                                      As Integer
-    Private Declare Auto Function WritePrivateProfileString Lib "kernel32.dll" _
-                                                           (ByVal lpApplicationName As String,
-                                                            ByVal lpKeyName As String,
-                                                            ByVal lpString As String,
-                                                            ByVal lpFileName As String) As Integer
-
     ''' <summary>
     ''' When the key is missing, lpDefault is returned, so an error can only be raised when both the
     ''' stored value and lpDefault are empty.

@@ -52,7 +52,12 @@ Partial Public Class MainPageClient
             If (result = DialogResult.Yes) Then
                 webclient.DownloadFile("https://" & server & "/dati/welnevel/win/welnevel_windows.zip", app_path & "welnevel_windows.zip")
                 webclient.Dispose()
-                ZipFile.ExtractToDirectory(app_path & "welnevel_windows.zip", app_path, True)
+                Using archivio As ZipArchive = ZipFile.OpenRead(app_path & "welnevel_windows.zip")
+                    For Each voce As ZipArchiveEntry In archivio.Entries.Where(Function(v) v.Name <> "")
+                        Directory.CreateDirectory(Path.GetDirectoryName(app_path & voce.FullName))
+                        voce.ExtractToFile(app_path & voce.FullName, True)
+                    Next
+                End Using
                 Process.Start(app_path & "setup.exe")
                 Process.GetCurrentProcess().Kill()
                 Me.Close()

@@ -65,13 +65,13 @@ Partial Public Class MainPageClient
                             ' The order of the checks decides which one wins.
                             If dato.Contains("FEED|") Then
                                 ' "FEED|3" feeds 3 lines. A missing or non-numeric count throws.
-                                Dim num As Integer = Integer.Parse(dato.Split("|", StringSplitOptions.RemoveEmptyEntries)(1))
+                                Dim num As Integer = Integer.Parse(dato.Split({"|"}, StringSplitOptions.RemoveEmptyEntries)(1))
                                 temp = ByteSplicer.Combine(e.FeedLines(num))
                             ElseIf dato.Contains("BARCODE|") Then
                                 ' Expected form is "BARCODE|data|type". For example
                                 ' "BARCODE|8001234567890|1" prints that value as EAN-13. A token
                                 ' without the type part throws on values(2).
-                                Dim values() As String = dato.Split("|", StringSplitOptions.RemoveEmptyEntries)
+                                Dim values() As String = dato.Split({"|"}, StringSplitOptions.RemoveEmptyEntries)
                                 ' Height is 54 dots and the human-readable text goes under the
                                 ' bars.
                                 temp = ByteSplicer.Combine(
@@ -80,7 +80,7 @@ Partial Public Class MainPageClient
                                     e.PrintBarcode(GetTipoBarcode(values(2)), values(1), BarcodeCode.CODE_B)
                                 )
                             ElseIf dato.Contains("LOGO|") Then
-                                Dim values() As String = dato.Split("|", StringSplitOptions.RemoveEmptyEntries)
+                                Dim values() As String = dato.Split({"|"}, StringSplitOptions.RemoveEmptyEntries)
                                 ' The logo is a Base64 image, which never contains "|", so
                                 ' values(1) holds all of it.
                                 Dim dato_logo As String = values(1)

@@ -491,7 +491,7 @@ Public Module funzioni
 
         Dim annoR As String = Year(data)
         Dim meseR As String = Month(data)
-        Dim giornoR As String = Day(data)
+        Dim giornoR As String = DateAndTime.Day(data)
         Dim oreR As String = Hour(orario)
         Dim minutiR As String = Minute(orario)
         Dim secondiR As String = Second(orario)
@@ -765,7 +765,7 @@ Public Module funzioni
             If meseR.Length < 2 Then
                 meseR = "0" & meseR
             End If
-            Dim giornoR As String = Day(data_reale)
+            Dim giornoR As String = DateAndTime.Day(data_reale)
             If giornoR.Length < 2 Then
                 giornoR = "0" & giornoR
             End If
@@ -784,7 +784,7 @@ Public Module funzioni
             If meseR.Length < 2 Then
                 meseR = "0" & meseR
             End If
-            Dim giornoR As String = Day(data_reale)
+            Dim giornoR As String = DateAndTime.Day(data_reale)
             If giornoR.Length < 2 Then
                 giornoR = "0" & giornoR
             End If
@@ -830,7 +830,7 @@ Public Module funzioni
     Public Function getDataeOraVoispeed(ByVal DataeOra As DateTime) As String
         Dim anno As String = Year(DataeOra)
         Dim mese As String = Month(DataeOra)
-        Dim giorno As String = Day(DataeOra)
+        Dim giorno As String = DateAndTime.Day(DataeOra)
         Dim ora As String = Hour(DataeOra)
         Dim minuti As String = Minute(DataeOra)
         Dim secondi As String = Second(DataeOra)
@@ -874,7 +874,7 @@ Public Module funzioni
         If meseR.Length < 2 Then
             meseR = "0" & meseR
         End If
-        Dim giornoR As String = Day(Now)
+        Dim giornoR As String = DateAndTime.Day(Now)
         If giornoR.Length < 2 Then
             giornoR = "0" & giornoR
         End If
@@ -916,7 +916,7 @@ Public Module funzioni
         If meseR.Length < 2 Then
             meseR = "0" & meseR
         End If
-        Dim giornoR As String = Day(ddd)
+        Dim giornoR As String = DateAndTime.Day(ddd)
         If giornoR.Length < 2 Then
             giornoR = "0" & giornoR
         End If
@@ -941,7 +941,7 @@ Public Module funzioni
         If meseR.Length < 2 Then
             meseR = "0" & meseR
         End If
-        Dim giornoR As String = Day(dataora)
+        Dim giornoR As String = DateAndTime.Day(dataora)
         If giornoR.Length < 2 Then
             giornoR = "0" & giornoR
         End If
@@ -1015,7 +1015,7 @@ Public Module funzioni
         If meseR.Length < 2 Then
             meseR = "0" & meseR
         End If
-        Dim giornoR As String = Day(ddd)
+        Dim giornoR As String = DateAndTime.Day(ddd)
         If giornoR.Length < 2 Then
             giornoR = "0" & giornoR
         End If

@@ -61,7 +61,7 @@ Public Class funzioniPOS
         For intloop = intstart To bytearray.Length - 1
             lrcbyte = lrcbyte Xor bytearray(intloop)
         Next
-        Return Convert.ToChar(lrcbyte)
+        Return System.Convert.ToChar(lrcbyte)
     End Function
 
     Public Shared Sub Connect(ip_address As String, network_port As Integer)
@@ -129,11 +129,11 @@ Public Class funzioniPOS
                         ' and the "0" at 9, the same layout as the request. The last character is
                         ' the LRC, so ETX sits at Length - 2. A reply shorter than these offsets
                         ' throws, and the Catch ends the loop.
-                        If ACK AndAlso message.StartsWith(stx) AndAlso Linq.Enumerable.ElementAt(message, 10) = "E" AndAlso message(message.Length - 2) = etx Then
+                        If ACK AndAlso message.StartsWith(stx) AndAlso System.Linq.Enumerable.ElementAt(message, 10) = "E" AndAlso message(message.Length - 2) = etx Then
                             terminalIdresponse = message.Substring(1, 8)
                             ' Index 12 is the result code. "0" means approved, and anything else
                             ' is treated as a refusal.
-                            If Linq.Enumerable.ElementAt(message, 12) = "0" Then  ' controllore la risposta 0 3 corretta
+                            If System.Linq.Enumerable.ElementAt(message, 12) = "0" Then  ' controllore la risposta 0 3 corretta
                                 payment_result = "Transazione approvata"
                                 ' The first tag found anywhere in the reply decides the type. With
                                 ' none found, transaction_type keeps its previous value.
@@ -157,7 +157,7 @@ Public Class funzioniPOS
                                 ' Seven characters: a three-digit day of the year followed by
                                 ' HHMM. "0351430" gives day 35, so 4 February, at 14:30.
                                 Dim messageDate As String = message.Substring(41, 7)
-                                Dim day As Integer = Convert.ToInt64(messageDate.Substring(0, 3)) ' 003 = January 3
+                                Dim day As Integer = System.Convert.ToInt64(messageDate.Substring(0, 3)) ' 003 = January 3
                                 Dim hour As String = messageDate.Substring(3, 2)
                                 Dim minutes As String = messageDate.Substring(5, 2)
                                 Dim res As DateTime = DateTime.Now
@@ -207,7 +207,7 @@ Public Class funzioniPOS
                         ElseIf data(0) = 21 Then
                             Dim bad_luhn_byte = data(1)
                         End If
-                        If ACK AndAlso message.StartsWith(stx) AndAlso Linq.Enumerable.ElementAt(message, 10) = "s" AndAlso message(message.Length - 2) = etx Then
+                        If ACK AndAlso message.StartsWith(stx) AndAlso System.Linq.Enumerable.ElementAt(message, 10) = "s" AndAlso message(message.Length - 2) = etx Then
                             terminalIdresponse = message.Substring(1, 8)
                             ' Ten characters in DDMMYYHHMM form, split after the loop.
                             datetime_status = message.Substring(21, 10)
@@ -243,9 +243,9 @@ Public Class funzioniPOS
                         ElseIf data(0) = 21 Then
                             Dim bad_luhn_byte = data(1)
                         End If
-                        If ACK AndAlso message.StartsWith(stx) AndAlso Linq.Enumerable.ElementAt(message, 10) = "T" AndAlso message(message.Length - 2) = etx Then
+                        If ACK AndAlso message.StartsWith(stx) AndAlso System.Linq.Enumerable.ElementAt(message, 10) = "T" AndAlso message(message.Length - 2) = etx Then
                             terminalIdresponse = message.Substring(1, 8)
-                            If Linq.Enumerable.ElementAt(message, 12) = "0" Then  ' controllore la 0 corretta
+                            If System.Linq.Enumerable.ElementAt(message, 12) = "0" Then  ' controllore la 0 corretta
                                 totals_result = "Operazione effettuata"
                                 ' Sixteen digits in cents: "0000000000012550" becomes 125.5,
                                 ' formatted with the current culture.
@@ -264,9 +264,9 @@ Public Class funzioniPOS
                         ElseIf data(0) = 21 Then
                             Dim bad_luhn_byte = data(1)
                         End If
-                        If ACK AndAlso message.StartsWith(stx) AndAlso Linq.Enumerable.ElementAt(message, 10) = "C" AndAlso message(message.Length - 2) = etx Then
+                        If ACK AndAlso message.StartsWith(stx) AndAlso System.Linq.Enumerable.ElementAt(message, 10) = "C" AndAlso message(message.Length - 2) = etx Then
                             terminalIdresponse = message.Substring(1, 8)
-                            If Linq.Enumerable.ElementAt(message, 12) = "0" Then  ' controllore la 0 corretta
+                            If System.Linq.Enumerable.ElementAt(message, 12) = "0" Then  ' controllore la 0 corretta
                                 closure_result = "Operazione effettuata"
                                 closure_total = (cDouble(message.Substring(13, 16)) / 100).ToString
                             Else
@@ -435,7 +435,7 @@ Public Class funzioniPOS
         End If
 
         Try
-            dRet = Convert.ToDouble(sString)
+            dRet = System.Convert.ToDouble(sString)
         Catch ex As Exception
             dRet = 0
         End Try
@@ -471,7 +471,7 @@ Public Class funzioniPOS
         iRet = 0
 
         Try
-            iRet = Convert.ToInt64(source)
+            iRet = System.Convert.ToInt64(source)
         Catch ex As Exception
             iRet = 0
         End Try
@@ -511,13 +511,12 @@ Public Class funzioniPOS
             Dim messageBytes() As Byte = ASCII.GetBytes(paymentMessage)
             ' A failed write is ignored and the reply is still awaited.
             Try
-                Await stream.WriteAsync(messageBytes)
+                stream.Write(messageBytes, 0, messageBytes.Length)
             Catch ex As Exception
             End Try
             ' Set before ListenResponse, which dispatches on it.
             operation_type = "payment"
-            ' Runs synchronously, blocking the thread that resumes after the Await until the
-            ' connection closes.
+            ' Runs synchronously, blocking the calling thread until the connection closes.
             ListenResponse()
         End If
 
@@ -533,7 +532,7 @@ Public Class funzioniPOS
             Dim statusMessage As String = String.Format(stx & message & etx & LRC)
             Dim messageBytes() As Byte = ASCII.GetBytes(statusMessage)
             Try
-                Await stream.WriteAsync(messageBytes)
+                stream.Write(messageBytes, 0, messageBytes.Length)
             Catch ex As Exception
 
             End Try
@@ -552,7 +551,7 @@ Public Class funzioniPOS
             Dim closureMessage As String = String.Format(stx & message & etx & LRC)
             Dim messageBytes() As Byte = ASCII.GetBytes(closureMessage)
             Try
-                Await stream.WriteAsync(messageBytes)
+                stream.Write(messageBytes, 0, messageBytes.Length)
             Catch ex As Exception
 
             End Try
@@ -571,7 +570,7 @@ Public Class funzioniPOS
             Dim closureMessage As String = String.Format(stx & message & etx & LRC)
             Dim messageBytes() As Byte = ASCII.GetBytes(closureMessage)
             Try
-                Await stream.WriteAsync(messageBytes)
+                stream.Write(messageBytes, 0, messageBytes.Length)
             Catch ex As Exception
 
             End Try

@@ -25,7 +25,7 @@ Public Module variabili
     'Acceso File Ini
     Public IDAccesso As Integer = 0
     Public nomeCassa As String = ""
-    Public tipoCassa As Integer = 0
+    Public tipoCassa As TipoCassa = 0
     Public tipoComunicazioneCassa As Integer = 0
     Public protocollo_cassa As String = ""
     Public idAccessoTermica As Integer = 0
@@ -70,6 +70,13 @@ Public Module variabili
     Public Const CASSA_WPOS As Integer = 3
     Public Const CASSA_EPSON As Integer = 5
     Public Const CASSA_RCH As Integer = 6
+
+    Public Const TIPO_CASSA_SCONOSCIUTO As Integer = 0
+    Public Const TIPO_CASSA_OLIVETTI As Integer = CASSA_OLIVETTI
+    Public Const TIPO_CASSA_DITRON As Integer = CASSA_DITRON
+    Public Const TIPO_CASSA_WPOS As Integer = CASSA_WPOS
+    Public Const TIPO_CASSA_EPSON As Integer = CASSA_EPSON
+    Public Const TIPO_CASSA_RCH As Integer = CASSA_RCH
 
     ''' <summary>
     ''' Ditron and RCH both use 0 and 1 for their channel, so tipoComunicazioneCassa only means
@@ -117,3 +124,18 @@ Public Module variabili
     Public wposFileRis As String = ""
 
 End Module
+
+Namespace Casse
+''' <summary>
+''' The same codes as the CASSA_* constants, with 0 for a register not assigned yet. It stands in
+''' its own namespace so that the variable variabili.tipoCassa, typed with it, keeps its name.
+''' </summary>
+Public Enum TipoCassa
+    NONDEFINITO = TIPO_CASSA_SCONOSCIUTO
+    OLIVETTI = CASSA_OLIVETTI
+    DITRON = CASSA_DITRON
+    WPOS = CASSA_WPOS
+    EPSON = CASSA_EPSON
+    RCH = CASSA_RCH
+End Enum
+End Namespace
