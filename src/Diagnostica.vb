@@ -25,6 +25,7 @@ Public Class Diagnostica
     Private Sub Salva_Click(sender As Object, e As EventArgs) Handles Button1.Click
 
         FileIniUtils.IniWrite(variabili.percorsoFileIni, "General", "log", VarLog, False)
+        variabili.LogIni = VarLog
         Me.Close()
 
     End Sub

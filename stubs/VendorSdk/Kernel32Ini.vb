@@ -1,6 +1,8 @@
 ' Stand-in for kernel32's GetPrivateProfileString / WritePrivateProfileString, which Mono lacks:
 ' a managed reader and writer of the same INI files (sections and keys matched without case).
 Public Module Kernel32Ini
+    ' Calls from several threads (one per hub connection) are serialized, as Windows does.
+    Private ReadOnly Blocco As New Object
 
     Private Function LeggiRighe(ByVal file As String) As List(Of String)
         If Not IO.File.Exists(file) Then Return New List(Of String)
@@ -28,7 +30,10 @@ Public Module Kernel32Ini
     ''' <summary>Copies the key's value (or lpDefault) into lpReturnedString and returns its length.</summary>
     Public Function GetPrivateProfileString(ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpDefault As String,
                                             ByRef lpReturnedString As String, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
-        Dim righe As List(Of String) = LeggiRighe(lpFileName)
+        Dim righe As List(Of String)
+        SyncLock Blocco
+            righe = LeggiRighe(lpFileName)
+        End SyncLock
         Dim inizio, fine As Integer
         Dim i As Integer = Trova(righe, lpApplicationName, lpKeyName, inizio, fine)
         Dim valore As String = If(lpDefault, "")
@@ -41,6 +46,12 @@ Public Module Kernel32Ini
 
     ''' <summary>Sets the key (Nothing value: removes it; Nothing key: removes the section), creating file and section.</summary>
     Public Function WritePrivateProfileString(ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal lpFileName As String) As Integer
+        SyncLock Blocco
+            Return Scrivi(lpApplicationName, lpKeyName, lpString, lpFileName)
+        End SyncLock
+    End Function
+
+    Private Function Scrivi(ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal lpFileName As String) As Integer
         Try
             Dim righe As List(Of String) = LeggiRighe(lpFileName)
             Dim inizio, fine As Integer

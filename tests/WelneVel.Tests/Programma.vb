@@ -1,0 +1,129 @@
+' Test helpers: WelneVel's main window runs on its own UI thread as the program runs it, in a
+' working folder holding settings.ini, with the hub stand-in listening on 127.0.0.1.
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Reflection
+Imports System.Threading
+
+<SetUpFixture>
+Public Class Programma
+    Public Shared Hub As HubServer
+    Public Shared PortaHub As Integer
+    Public Shared Cartella As String
+    Public Shared Finestra As MainPageClient
+    Private Shared _ui As Thread
+
+    <OneTimeSetUp>
+    Public Sub Prepara()
+        Cartella = Path.Combine(Path.GetTempPath(), "welnevel-test-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Cartella)
+        Directory.SetCurrentDirectory(Cartella)
+        Dim dati As String = Path.Combine(TestContext.CurrentContext.TestDirectory, "dati")
+        For Each f As String In Directory.GetFiles(dati, "*", SearchOption.AllDirectories)
+            Dim dest As String = Path.Combine(Cartella, f.Substring(dati.Length + 1))
+            Directory.CreateDirectory(Path.GetDirectoryName(dest))
+            File.Copy(f, dest)
+        Next
+        PortaHub = PortaLibera()
+        AvviaHub()
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub Chiudi()
+        Esci()
+        Hub.Stop()
+    End Sub
+
+    Public Shared Sub AvviaHub()
+        Hub = New HubServer(PortaHub, "devices.txt", Cartella)
+        Hub.Start()
+    End Sub
+
+    Public Shared Function PortaLibera() As Integer
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start()
+        Dim p As Integer = CType(l.LocalEndpoint, IPEndPoint).Port
+        l.Stop()
+        Return p
+    End Function
+
+    ''' <summary>Writes settings.ini: [General] pointing at the hub stand-in, then the given lines.</summary>
+    Public Shared Sub Impostazioni(ParamArray righe As String())
+        File.WriteAllLines("settings.ini", {"[General]", "server=127.0.0.1", "port=" & PortaHub}.Concat(righe))
+    End Sub
+
+    Public Shared Function Ini(sezione As String, chiave As String) As String
+        Return FileIniUtils.IniRead(Path.Combine(Cartella, "settings.ini"), sezione, chiave)
+    End Function
+
+    ''' <summary>Starts the program anew (the previous one ends, its hub connections stopped) and waits for its Load.</summary>
+    Public Shared Sub Avvia()
+        Esci()
+        Dim pronto As New ManualResetEvent(False)
+        _ui = New Thread(Sub()
+                             Finestra = Global.WelneVel.My.MyProject.Forms.MainPageClient
+                             AddHandler Finestra.Load, Sub() pronto.Set()
+                             Application.Run(Finestra)
+                         End Sub)
+        _ui.SetApartmentState(ApartmentState.STA)
+        _ui.IsBackground = True
+        _ui.Start()
+        Assert.That(pronto.WaitOne(60000), "the main window did not load")
+        Ui(Sub() Application.DoEvents())
+    End Sub
+
+    Public Shared Sub Esci()
+        If _ui Is Nothing OrElse Not _ui.IsAlive Then Return
+        For Each c In {Finestra.connectionCassa, Finestra.connectionTermica, Finestra.connectionDymo, Finestra.connectionPos, Finestra.connectionZebra}
+            If c IsNot Nothing Then c.Stop(TimeSpan.FromSeconds(2))
+        Next
+        For Each f As Form In Ui(Function() Application.OpenForms.Cast(Of Form).Where(Function(x) x IsNot Finestra).ToList())
+            Ui(Sub() f.Close())
+        Next
+        Ui(Sub() Finestra.EsciToolStripMenuItem.PerformClick())
+        Assert.That(_ui.Join(20000), "the program did not end")
+    End Sub
+
+    Public Shared Sub Ui(azione As Action)
+        Finestra.Invoke(azione)
+    End Sub
+
+    Public Shared Function Ui(Of T)(funzione As Func(Of T)) As T
+        Return CType(Finestra.Invoke(funzione), T)
+    End Function
+
+    Public Shared Sub Attendi(condizione As Func(Of Boolean), cosa As String, Optional secondi As Integer = 30)
+        Dim fine As Date = Date.Now.AddSeconds(secondi)
+        While Not condizione()
+            If Date.Now > fine Then Assert.Fail("timed out waiting for " & cosa)
+            Thread.Sleep(100)
+        End While
+    End Sub
+
+    ''' <summary>Waits for an open form of type T.</summary>
+    Public Shared Function Modulo(Of T As Form)() As T
+        Dim f As T = Nothing
+        Attendi(Function()
+                    f = Ui(Function() Application.OpenForms.OfType(Of T)().FirstOrDefault())
+                    Return f IsNot Nothing
+                End Function, GetType(T).Name)
+        Return f
+    End Function
+
+    ''' <summary>Waits for a message box, answers it and returns its text.</summary>
+    Public Shared Function Messaggio(Optional risposta As DialogResult = DialogResult.OK) As String
+        Dim box As Form = Nothing
+        Attendi(Function()
+                    box = Ui(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm"))
+                    Return box IsNot Nothing
+                End Function, "a message box")
+        Dim testo As String = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
+        box.Invoke(Sub() box.DialogResult = risposta)
+        Return testo
+    End Function
+
+    ''' <summary>Raises a WinForms timer's Tick as its interval would.</summary>
+    Public Shared Sub Scatta(timer As Timer)
+        Ui(Sub() GetType(Timer).GetMethod("OnTick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(timer, {EventArgs.Empty}))
+    End Sub
+End Class

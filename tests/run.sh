@@ -1,0 +1,30 @@
+#!/usr/bin/env bash
+# Installs what the tests need (Mono, Xvfb, a certificate Mono trusts for the update server on
+# 127.0.0.1), builds WelneVel with its stand-ins and tests, and runs the tests under Xvfb.
+set -euo pipefail
+cd "$(dirname "$0")/.."
+if ! command -v mono >/dev/null || ! command -v xvfb-run >/dev/null || ! command -v openssl >/dev/null; then
+    apt-get update
+    DEBIAN_FRONTEND=noninteractive apt-get install -y mono-complete ca-certificates-mono xvfb xauth openssl
+fi
+cert=/usr/local/share/ca-certificates/welnevel-hub.crt
+if [ ! -f tests/WelneVel.Tests/dati/hub.pfx ] || [ ! -f "$cert" ]; then
+    openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj "/CN=127.0.0.1" -addext "subjectAltName=IP:127.0.0.1,DNS:localhost" \
+        -keyout /tmp/welnevel-hub.key -out /tmp/welnevel-hub.crt 2>/dev/null
+    openssl pkcs12 -export -in /tmp/welnevel-hub.crt -inkey /tmp/welnevel-hub.key -out tests/WelneVel.Tests/dati/hub.pfx -passout pass:
+    cp /tmp/welnevel-hub.crt "$cert"
+    update-ca-certificates >/dev/null
+    cert-sync --quiet /etc/ssl/certs/ca-certificates.crt
+fi
+dotnet build tests/WelneVel.Tests -c Release -v q -nologo
+out=tests/WelneVel.Tests/bin/Release/net48
+runner=$(find ~/.nuget/packages/nunit.consolerunner -name nunit3-console.exe | head -n 1)
+set +e
+( cd "$out" && MONO_IOMAP=all xvfb-run -a -s "-screen 0 1024x768x24" mono "$runner" WelneVel.Tests.dll --inprocess --result=TestResult.xml "$@" ) | tee /tmp/welnevel-tests.log
+rc=${PIPESTATUS[0]}
+set -e
+summary=$(grep -m1 "Test Count:" /tmp/welnevel-tests.log || true)
+passed=$(echo "$summary" | sed -n 's/.*Passed: \([0-9]*\).*/\1/p')
+failed=$(echo "$summary" | sed -n 's/.*Failed: \([0-9]*\).*/\1/p')
+echo "${passed:-0} passed, ${failed:-1} failed"
+exit $rc
