@@ -16,12 +16,16 @@ if [ ! -f tests/WelneVel.Tests/dati/hub.pfx ] || [ ! -f "$cert" ]; then
     update-ca-certificates >/dev/null
     cert-sync --quiet /etc/ssl/certs/ca-certificates.crt
 fi
-dotnet build tests/WelneVel.Tests -c Release -v q -nologo
+dotnet build tests/WelneVel.Tests -c Release -v q -nologo -clp:ErrorsOnly
 out=tests/WelneVel.Tests/bin/Release/net48
 runner=$(find ~/.nuget/packages/nunit.consolerunner -name nunit3-console.exe | head -n 1)
 set +e
-( cd "$out" && MONO_IOMAP=all xvfb-run -a -s "-screen 0 1024x768x24" mono "$runner" WelneVel.Tests.dll --inprocess --result=TestResult.xml "$@" ) | tee /tmp/welnevel-tests.log
-rc=${PIPESTATUS[0]}
+for try in 1 2; do
+    ( cd "$out" && MONO_IOMAP=all xvfb-run -a -s "-screen 0 1024x768x24" mono "$runner" WelneVel.Tests.dll --inprocess --result=TestResult.xml "$@" ) 2>&1 | tee /tmp/welnevel-tests.log
+    rc=${PIPESTATUS[0]}
+    # Mono now and then crashes natively while starting X11 before any test ran: run once more then.
+    grep -q "Test Count:" /tmp/welnevel-tests.log && break
+done
 set -e
 summary=$(grep -m1 "Test Count:" /tmp/welnevel-tests.log || true)
 passed=$(echo "$summary" | sed -n 's/.*Passed: \([0-9]*\).*/\1/p')

@@ -28,10 +28,8 @@ Public Class Avvio
         Ui(Sub() GetType(NotifyIcon).GetMethod("OnMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
                Invoke(Finestra.NotifyIcon1, {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)}))
         Assert.That(Ui(Function() Finestra.Visible), Iz.True)
-        Dim filo As Threading.Thread = Nothing
-        Ui(Sub() filo = Threading.Thread.CurrentThread)
         Ui(Sub() Finestra.EsciToolStripMenuItem1.PerformClick())
-        Assert.That(filo.Join(10000), Iz.True)
+        Assert.That(Terminato.WaitOne(10000), Iz.True)
     End Sub
 
     <Test>

@@ -57,23 +57,39 @@ Public Class Programma
     End Function
 
     ''' <summary>Starts the program anew (the previous one ends, its hub connections stopped) and waits for its Load.</summary>
+    ''' <remarks>All runs share one UI thread, as Mono posts every await continuation to the first one.</remarks>
     Public Shared Sub Avvia()
         Esci()
         Dim pronto As New ManualResetEvent(False)
-        _ui = New Thread(Sub()
-                             Finestra = Global.WelneVel.My.MyProject.Forms.MainPageClient
-                             AddHandler Finestra.Load, Sub() pronto.Set()
-                             Application.Run(Finestra)
-                         End Sub)
-        _ui.SetApartmentState(ApartmentState.STA)
-        _ui.IsBackground = True
-        _ui.Start()
+        Terminato.Reset()
+        _richiesta = pronto
+        If _ui Is Nothing Then
+            _ui = New Thread(AddressOf CicloUi) With {.IsBackground = True}
+            _ui.SetApartmentState(ApartmentState.STA)
+            _ui.Start()
+        End If
+        _nuovaEsecuzione.Set()
         Assert.That(pronto.WaitOne(60000), "the main window did not load")
         Ui(Sub() Application.DoEvents())
     End Sub
 
+    Public Shared ReadOnly Terminato As New ManualResetEvent(True)
+    Private Shared ReadOnly _nuovaEsecuzione As New AutoResetEvent(False)
+    Private Shared _richiesta As ManualResetEvent
+
+    Private Shared Sub CicloUi()
+        While True
+            _nuovaEsecuzione.WaitOne()
+            Dim pronto As ManualResetEvent = _richiesta
+            Finestra = Global.WelneVel.My.MyProject.Forms.MainPageClient
+            AddHandler Finestra.Load, Sub() pronto.Set()
+            Application.Run(Finestra)
+            Terminato.Set()
+        End While
+    End Sub
+
     Public Shared Sub Esci()
-        If _ui Is Nothing OrElse Not _ui.IsAlive Then Return
+        If Terminato.WaitOne(0) Then Return
         For Each c In {Finestra.connectionCassa, Finestra.connectionTermica, Finestra.connectionDymo, Finestra.connectionPos, Finestra.connectionZebra}
             If c IsNot Nothing Then c.Stop(TimeSpan.FromSeconds(2))
         Next
@@ -81,7 +97,7 @@ Public Class Programma
             Ui(Sub() f.Close())
         Next
         Ui(Sub() Finestra.EsciToolStripMenuItem.PerformClick())
-        Assert.That(_ui.Join(20000), "the program did not end")
+        Assert.That(Terminato.WaitOne(20000), "the program did not end")
     End Sub
 
     Public Shared Sub Ui(azione As Action)
@@ -123,7 +139,7 @@ Public Class Programma
     End Function
 
     ''' <summary>Raises a WinForms timer's Tick as its interval would.</summary>
-    Public Shared Sub Scatta(timer As Timer)
-        Ui(Sub() GetType(Timer).GetMethod("OnTick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(timer, {EventArgs.Empty}))
+    Public Shared Sub Scatta(timer As System.Windows.Forms.Timer)
+        Ui(Sub() GetType(System.Windows.Forms.Timer).GetMethod("OnTick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(timer, {EventArgs.Empty}))
     End Sub
 End Class
