@@ -49,7 +49,8 @@ Public Class TerminalePos
                 Using client As TcpClient = _listener.AcceptTcpClient()
                     Try
                         Servi(client.GetStream())
-                    Catch ex As IOException
+                    Catch ex As Exception
+                        Console.WriteLine("pos: " & ex.Message)
                     End Try
                 End Using
             End While
@@ -71,19 +72,19 @@ Public Class TerminalePos
 
     Private Sub Servi(flusso As NetworkStream)
         flusso.ReadTimeout = 10000
-        Dim trama As String = Leggi(flusso)
-        If trama = "" Then Return
+        Dim richiesta As String = Leggi(flusso)
+        If richiesta = "" Then Return
         SyncLock Richieste
-            Richieste.Add(trama)
+            Richieste.Add(richiesta)
         End SyncLock
-        Console.WriteLine("request " & trama.Replace(STX, "<STX>").Replace(ETX, "<ETX>"))
-        If trama.Length < 4 OrElse trama(0) <> STX OrElse trama(trama.Length - 2) <> ETX OrElse Lrc(trama.Substring(0, trama.Length - 1)) <> trama(trama.Length - 1) Then
+        Console.WriteLine("request " & richiesta.Replace(STX, "<STX>").Replace(ETX, "<ETX>"))
+        If richiesta.Length < 4 OrElse richiesta(0) <> STX OrElse richiesta(richiesta.Length - 2) <> ETX OrElse Lrc(richiesta.Substring(0, richiesta.Length - 1)) <> richiesta(richiesta.Length - 1) Then
             Scrivi(flusso, NAK & ETX & Lrc(NAK & ETX))
             Return
         End If
         Scrivi(flusso, ACK & ETX & Lrc(ACK & ETX))
         Thread.Sleep(200)
-        Scrivi(flusso, Trama(Risposta(trama.Substring(1, trama.Length - 3))))
+        Scrivi(flusso, Trama(Risposta(richiesta.Substring(1, richiesta.Length - 3))))
         Leggi(flusso)
     End Sub
 

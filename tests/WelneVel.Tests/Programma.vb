@@ -108,6 +108,11 @@ Public Class Programma
         Return CType(Finestra.Invoke(funzione), T)
     End Function
 
+    ''' <summary>Clicks a button without waiting for its handler, which may show a message box.</summary>
+    Public Shared Sub Clic(pulsante As Button)
+        Finestra.BeginInvoke(New Action(Sub() pulsante.PerformClick()))
+    End Sub
+
     Public Shared Sub Attendi(condizione As Func(Of Boolean), cosa As String, Optional secondi As Integer = 30)
         Dim fine As Date = Date.Now.AddSeconds(secondi)
         While Not condizione()

@@ -38,7 +38,7 @@ Public Class Termica
         Ui(Sub() Finestra.ConfigTermicaButton.PerformClick())
         Dim f As ConfiguraTermica = Modulo(Of ConfiguraTermica)()
         Ui(Sub() f.TextBoxPort.Text = altra.ToString())
-        Ui(Sub() f.ButtonConnect.PerformClick())
+        Clic(f.ButtonConnect)
         Assert.That(Messaggio(), Iz.EqualTo("Parametri corretti, connessione riuscita"))
         Attendi(Function() Ini("Termica", "port") = altra.ToString(), "the saved port")
         Attendi(Function() File.Exists(_file & "b.txt") AndAlso File.ReadAllText(_file & "b.txt").Contains("CONNESSIONE RIUSCITA"), "the test print")
@@ -47,7 +47,7 @@ Public Class Termica
         Ui(Sub() Finestra.ConfigTermicaButton.PerformClick())
         f = Modulo(Of ConfiguraTermica)()
         Ui(Sub() f.TextBoxPort.Text = PortaLibera().ToString())
-        Ui(Sub() f.ButtonConnect.PerformClick())
+        Clic(f.ButtonConnect)
         Assert.That(Messaggio(), Iz.EqualTo("Connessione non riuscita "))
         Attendi(Function() Ui(Function() f.IsDisposed), "the dialog to close")
 
