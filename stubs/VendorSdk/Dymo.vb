@@ -55,10 +55,10 @@ Namespace DymoSDK.Implementations
             If Not GetPrinters().Any(Function(p) p.Name = printerName AndAlso p.IsConnected) Then
                 Throw New InvalidOperationException("Printer not found: " & printerName)
             End If
-            Dim cartella As String = IO.Path.Combine(Cartella, printerName)
+            Dim destinazione As String = IO.Path.Combine(Cartella, printerName)
             For c As Integer = 1 To copies
-                Dim n As Integer = IO.Directory.GetFiles(cartella, "label*.xml").Length + 1
-                IO.File.WriteAllText(IO.Path.Combine(cartella, "label" & n.ToString("D5") & ".xml"), CType(label, DymoLabel).Xml.ToString())
+                Dim n As Integer = IO.Directory.GetFiles(destinazione, "label*.xml").Length + 1
+                IO.File.WriteAllText(IO.Path.Combine(destinazione, "label" & n.ToString("D5") & ".xml"), CType(label, DymoLabel).Xml.ToString())
             Next
             Return True
         End Function
