@@ -10,6 +10,7 @@ Partial Public Class MainPageClient
             ScriviLogTx("OnChangedFileRCH - inizio")
         End If
         Dim risultato As String = leggiRisultatoRCH()
+        TryCast(sender, IO.FileSystemWatcher).EnableRaisingEvents = False
         Dim arr() As String = Split(risultato, "=")
         Dim valore_num_scontrino As String = arr(1)
         If LogIni = True Then
@@ -43,6 +44,7 @@ Partial Public Class MainPageClient
         End If
 
         Dim risultato As String = leggiRisultatoWPOS()
+        TryCast(sender, IO.FileSystemWatcher).EnableRaisingEvents = False
         Try
             ' Only the second CRLF-separated line is examined. With fewer lines, nothing is
             ' reported.

@@ -48,10 +48,11 @@ Public Class DriverFile
         Return {Path.Combine(cartella, nome)}.Where(AddressOf File.Exists).ToArray()
     End Function
 
-    ''' <summary>Reads and removes a file the program wrote, once the program has closed it.</summary>
+    ''' <summary>Reads and removes a file the program wrote, once the program has written and closed it.</summary>
     Private Shared Function Prendi(file As String) As String
         Try
             Dim testo As String = IO.File.ReadAllText(file)
+            If testo = "" Then Return Nothing
             IO.File.Delete(file)
             Return testo
         Catch ex As IOException
@@ -101,10 +102,10 @@ Public Class DriverFile
             Next
             Dim wpos As String = Leggi("WPOS", "path"), com As String = ".00" & Leggi("WPOS", "com")
             Dim avvio As String = Path.Combine(wpos, "SR_START" & com)
-            If File.Exists(avvio) AndAlso File.Exists(Path.Combine(wpos, "SR_DATI" & com)) Then
-                Dim chiave As String = Prendi(avvio)
+            If File.Exists(avvio) AndAlso File.Exists(Path.Combine(wpos, "SR_DATI" & com)) AndAlso New FileInfo(avvio).Length > 0 Then
                 Dim testo As String = Prendi(Path.Combine(wpos, "SR_DATI" & com))
-                If chiave IsNot Nothing AndAlso testo IsNot Nothing Then
+                Dim chiave As String = If(testo Is Nothing, Nothing, Prendi(avvio))
+                If chiave IsNot Nothing Then
                     Console.WriteLine("WPOS receipt:" & vbLf & testo)
                     Risultato(Path.Combine(wpos, "SR_OUT" & com), If(chiave.Trim() = Leggi("WPOS", "chiaveWpos"),
                         "ESITO OK" & vbCrLf & "OK SCONTR. FISCALE N. " & Prossimo("WPOS").ToString("D4") & ",TOT" & vbCrLf, "ESITO KO" & vbCrLf & "CHIAVE ERRATA" & vbCrLf))
