@@ -11,7 +11,7 @@ cert=/usr/local/share/ca-certificates/welnevel-hub.crt
 if [ ! -f tests/WelneVel.Tests/dati/hub.pfx ] || [ ! -f "$cert" ]; then
     openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj "/CN=127.0.0.1" -addext "subjectAltName=IP:127.0.0.1,DNS:localhost" \
         -keyout /tmp/welnevel-hub.key -out /tmp/welnevel-hub.crt 2>/dev/null
-    openssl pkcs12 -export -in /tmp/welnevel-hub.crt -inkey /tmp/welnevel-hub.key -out tests/WelneVel.Tests/dati/hub.pfx -passout pass:
+    openssl pkcs12 -export -keypbe PBE-SHA1-3DES -certpbe PBE-SHA1-3DES -macalg sha1 -in /tmp/welnevel-hub.crt -inkey /tmp/welnevel-hub.key -out tests/WelneVel.Tests/dati/hub.pfx -passout pass:
     cp /tmp/welnevel-hub.crt "$cert"
     update-ca-certificates >/dev/null
     cert-sync --quiet /etc/ssl/certs/ca-certificates.crt
