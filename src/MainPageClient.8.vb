@@ -166,7 +166,7 @@ Partial Public Class MainPageClient
                     End If
                 End If
                 primoAvvio = False
-                riduciSystemTray("", 0)
+                BeginInvoke(New Action(Sub() riduciSystemTray("", 0)))
             End If
         End If
 

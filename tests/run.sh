@@ -3,19 +3,22 @@
 # 127.0.0.1), builds WelneVel with its stand-ins and tests, and runs the tests under Xvfb.
 set -euo pipefail
 cd "$(dirname "$0")/.."
-if ! command -v mono >/dev/null || ! command -v xvfb-run >/dev/null || ! command -v openssl >/dev/null; then
+if ! command -v mono >/dev/null || ! command -v xvfb-run >/dev/null || ! command -v xdotool >/dev/null; then
     apt-get update
-    DEBIAN_FRONTEND=noninteractive apt-get install -y mono-complete ca-certificates-mono xvfb xauth openssl
+    DEBIAN_FRONTEND=noninteractive apt-get install -y mono-complete ca-certificates-mono xvfb xauth openssl xdotool
 fi
-cert=/usr/local/share/ca-certificates/welnevel-hub.crt
-if [ ! -f tests/WelneVel.Tests/dati/hub.pfx ] || [ ! -f "$cert" ]; then
-    openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj "/CN=127.0.0.1" -addext "subjectAltName=IP:127.0.0.1,DNS:localhost" \
-        -keyout /tmp/welnevel-hub.key -out /tmp/welnevel-hub.crt 2>/dev/null
-    openssl pkcs12 -export -keypbe PBE-SHA1-3DES -certpbe PBE-SHA1-3DES -macalg sha1 -in /tmp/welnevel-hub.crt -inkey /tmp/welnevel-hub.key -out tests/WelneVel.Tests/dati/hub.pfx -passout pass:
-    cp /tmp/welnevel-hub.crt "$cert"
+# The update server's certificate (for 127.0.0.1), made once per machine and trusted by Mono.
+keys=/usr/local/share/welnevel-hub
+if [ ! -f $keys/hub.pfx ]; then
+    mkdir -p $keys
+    openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj "/CN=127.0.0.1" \
+        -addext "subjectAltName=IP:127.0.0.1,DNS:127.0.0.1,DNS:localhost" -keyout $keys/hub.key -out $keys/hub.crt 2>/dev/null
+    openssl pkcs12 -export -keypbe PBE-SHA1-3DES -certpbe PBE-SHA1-3DES -macalg sha1 -in $keys/hub.crt -inkey $keys/hub.key -out $keys/hub.pfx -passout pass:
+    cp $keys/hub.crt /usr/local/share/ca-certificates/welnevel-hub.crt
     update-ca-certificates >/dev/null
     cert-sync --quiet /etc/ssl/certs/ca-certificates.crt
 fi
+cp $keys/hub.pfx tests/WelneVel.Tests/dati/hub.pfx
 dotnet build tests/WelneVel.Tests -c Release -v q -nologo -clp:ErrorsOnly
 out=tests/WelneVel.Tests/bin/Release/net48
 runner=$(find ~/.nuget/packages/nunit.consolerunner -name nunit3-console.exe | head -n 1)

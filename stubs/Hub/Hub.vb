@@ -37,6 +37,7 @@ Public Class HubServer
     Public Sub ServiAggiornamento(porta As Integer, versione As String, zip As String, certificato As X509Certificate2)
         _versione = versione
         _zip = zip
+        If _https IsNot Nothing Then Return
         _https = New ServerHttp(porta, AddressOf Gestisci, certificato)
         _https.Start()
     End Sub
@@ -152,24 +153,23 @@ Public Class HubServer
         End Select
     End Sub
 
-    ''' <summary>Records a client call; a login* gets its loginConfirmed* or loginErrato* answer.</summary>
+    ''' <summary>Records a client call; a login* gets its loginConfirmed* or loginErrato* answer, and a
+    ''' confirmed login is where the hub sends the commands for that key.</summary>
     Private Sub Chiamata(c As ConnessioneHub, metodo As String, args As JArray)
         SyncLock Ricevute
             Ricevute.Add(Tuple.Create(metodo, args))
         End SyncLock
         Console.WriteLine("<- " & metodo & " " & args.ToString(Formatting.None))
-        If Not metodo.StartsWith("login") AndAlso Not metodo.StartsWith("refresh") Then Return
+        If Not metodo.StartsWith("login") Then Return
         Dim chiave As String = CStr(args(0))
-        Dim tipo As String = metodo.Substring(If(metodo.StartsWith("login"), 5, 7))
-        If metodo.StartsWith("login") Then
-            Dim valori As String() = Dispositivo(chiave, tipo)
-            If valori Is Nothing Then
-                Messaggio(c, New JObject(New JProperty("H", "DortadorHub"), New JProperty("M", "loginErrato" & tipo), New JProperty("A", New JArray("Chiave " & chiave & " non valida"))))
-                Return
-            End If
-            Dim a As New JArray(valori.Select(Function(v) If(IsNumeric(v) AndAlso Not v.Contains("."), CObj(CLng(v)), CObj(v))))
-            Messaggio(c, New JObject(New JProperty("H", "DortadorHub"), New JProperty("M", "loginConfirmed" & If(tipo = "Cassa", "", tipo)), New JProperty("A", a)))
+        Dim tipo As String = metodo.Substring(5)
+        Dim valori As String() = Dispositivo(chiave, tipo)
+        If valori Is Nothing Then
+            Messaggio(c, New JObject(New JProperty("H", "DortadorHub"), New JProperty("M", "loginErrato" & tipo), New JProperty("A", New JArray("Chiave " & chiave & " non valida"))))
+            Return
         End If
+        Dim a As New JArray(valori.Select(Function(v) If(IsNumeric(v) AndAlso Not v.Contains("."), CObj(CLng(v)), CObj(v))))
+        Messaggio(c, New JObject(New JProperty("H", "DortadorHub"), New JProperty("M", "loginConfirmed" & If(tipo = "Cassa", "", tipo)), New JProperty("A", a)))
         SyncLock _connessioni
             If Not _chiavi.ContainsKey(chiave) Then _chiavi(chiave) = New List(Of ConnessioneHub)
             _chiavi(chiave).RemoveAll(Function(x) x.Chiusa.WaitOne(0))

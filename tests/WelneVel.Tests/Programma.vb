@@ -47,8 +47,9 @@ Public Class Programma
         Return p
     End Function
 
-    ''' <summary>Writes settings.ini: [General] pointing at the hub stand-in, then the given lines.</summary>
+    ''' <summary>Ends the program, then writes settings.ini: [General] pointing at the hub stand-in, then the given lines.</summary>
     Public Shared Sub Impostazioni(ParamArray righe As String())
+        Esci()
         File.WriteAllLines("settings.ini", {"[General]", "server=127.0.0.1", "port=" & PortaHub}.Concat(righe))
     End Sub
 
@@ -88,16 +89,17 @@ Public Class Programma
         End While
     End Sub
 
+    ''' <summary>Ends the program as Esci does, then stops the hub connections it opened, closing included.</summary>
     Public Shared Sub Esci()
         If Terminato.WaitOne(0) Then Return
-        For Each c In {Finestra.connectionCassa, Finestra.connectionTermica, Finestra.connectionDymo, Finestra.connectionPos, Finestra.connectionZebra}
-            If c IsNot Nothing Then c.Stop(TimeSpan.FromSeconds(2))
-        Next
         For Each f As Form In Ui(Function() Application.OpenForms.Cast(Of Form).Where(Function(x) x IsNot Finestra).ToList())
             Ui(Sub() f.Close())
         Next
         Ui(Sub() Finestra.EsciToolStripMenuItem.PerformClick())
         Assert.That(Terminato.WaitOne(20000), "the program did not end")
+        For Each c In {Finestra.connectionCassa, Finestra.connectionTermica, Finestra.connectionDymo, Finestra.connectionPos, Finestra.connectionZebra}
+            If c IsNot Nothing Then c.Stop(TimeSpan.FromSeconds(2))
+        Next
     End Sub
 
     Public Shared Sub Ui(azione As Action)
@@ -135,7 +137,10 @@ Public Class Programma
     Public Shared Function Messaggio(Optional risposta As DialogResult = DialogResult.OK) As String
         Dim box As Form = Nothing
         Attendi(Function()
-                    box = Ui(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm"))
+                    Try
+                        box = Application.OpenForms.Cast(Of Form).ToList().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.IsHandleCreated)
+                    Catch ex As InvalidOperationException
+                    End Try
                     Return box IsNot Nothing
                 End Function, "a message box")
         Dim testo As String = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
