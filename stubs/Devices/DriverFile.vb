@@ -60,8 +60,9 @@ Public Class DriverFile
         End Try
     End Function
 
-    ''' <summary>Writes a result file anew in one write, as the drivers do.</summary>
+    ''' <summary>Writes a result file anew in one write, as the drivers do, after the time printing takes.</summary>
     Private Shared Sub Risultato(file As String, testo As String)
+        Thread.Sleep(500)
         IO.File.Delete(file)
         IO.File.WriteAllText(file, testo)
         Console.WriteLine("result " & file & ": " & testo)

@@ -2,53 +2,33 @@
 ' listens on a TCP port of 127.0.0.1 and writes what it receives to a file. The thermal printer
 ' keeps the raw bytes (<file>.bin) and the printable text (<file>.txt) decoded with the code page
 ' the bytes select, with its commands shown in brackets.
-Imports System.Net
 Imports System.Net.Sockets
-Imports System.Threading
 
 Public Class StampanteTcp
-    Private ReadOnly _listener As TcpListener
+    Inherits ServizioTcp
     Private ReadOnly _file As String
     Private ReadOnly _escPos As Boolean
 
     Public Sub New(porta As Integer, file As String, escPos As Boolean)
-        _listener = New TcpListener(IPAddress.Loopback, porta)
+        MyBase.New(porta)
         _file = file
         _escPos = escPos
     End Sub
 
-    Public Sub Start()
-        _listener.Start()
-        Dim t As New Thread(AddressOf Accetta) With {.IsBackground = True}
-        t.Start()
-    End Sub
-
-    Public Sub [Stop]()
-        _listener.Stop()
-    End Sub
-
-    Private Sub Accetta()
-        Try
-            While True
-                Using client As TcpClient = _listener.AcceptTcpClient()
-                    Dim dati As New MemoryStream()
-                    client.GetStream().CopyTo(dati)
-                    SyncLock Me
-                        If _escPos Then
-                            Using f As New FileStream(_file & ".bin", FileMode.Append)
-                                dati.WriteTo(f)
-                            End Using
-                            IO.File.AppendAllText(_file & ".txt", Decodifica(dati.ToArray()))
-                        Else
-                            IO.File.AppendAllText(_file, Encoding.UTF8.GetString(dati.ToArray()))
-                        End If
-                    End SyncLock
-                    Console.WriteLine("printed " & dati.Length & " bytes")
+    Protected Overrides Sub Servi(client As TcpClient)
+        Dim dati As New MemoryStream()
+        client.GetStream().CopyTo(dati)
+        SyncLock Me
+            If _escPos Then
+                Using f As New FileStream(_file & ".bin", FileMode.Append)
+                    dati.WriteTo(f)
                 End Using
-            End While
-        Catch ex As SocketException
-        Catch ex As ObjectDisposedException
-        End Try
+                IO.File.AppendAllText(_file & ".txt", Decodifica(dati.ToArray()))
+            Else
+                IO.File.AppendAllText(_file, Encoding.UTF8.GetString(dati.ToArray()))
+            End If
+        End SyncLock
+        Console.WriteLine("printed " & dati.Length & " bytes")
     End Sub
 
     ''' <summary>The text of an ESC/POS stream: characters in the selected code page, commands as [..].</summary>

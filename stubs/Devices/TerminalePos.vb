@@ -3,13 +3,12 @@
 ' wrong LRC is answered NAK; a good one ACK, then the response, computed from the request: payments
 ' (refused above the limit), status, totals since the last closure, and the closure that resets them.
 ' The connection closes once the client acknowledges the response.
-Imports System.Net
 Imports System.Net.Sockets
 Imports System.Threading
 
 Public Class TerminalePos
+    Inherits ServizioTcp
     Public Const STX As Char = ChrW(2), ETX As Char = ChrW(3), ACK As Char = ChrW(6), NAK As Char = ChrW(21)
-    Private ReadOnly _listener As TcpListener
     ''' <summary>Payments above this amount (in cents) are refused.</summary>
     Public LimiteCentesimi As Long = 100000
     Public Transazioni As Integer
@@ -18,7 +17,7 @@ Public Class TerminalePos
     Public ReadOnly Richieste As New List(Of String)
 
     Public Sub New(porta As Integer)
-        _listener = New TcpListener(IPAddress.Loopback, porta)
+        MyBase.New(porta)
     End Sub
 
     Public Shared Function Lrc(testo As String) As Char
@@ -33,32 +32,6 @@ Public Class TerminalePos
         Return STX & messaggio & ETX & Lrc(STX & messaggio & ETX)
     End Function
 
-    Public Sub Start()
-        _listener.Start()
-        Dim t As New Thread(AddressOf Accetta) With {.IsBackground = True}
-        t.Start()
-    End Sub
-
-    Public Sub [Stop]()
-        _listener.Stop()
-    End Sub
-
-    Private Sub Accetta()
-        Try
-            While True
-                Using client As TcpClient = _listener.AcceptTcpClient()
-                    Try
-                        Servi(client.GetStream())
-                    Catch ex As Exception
-                        Console.WriteLine("pos: " & ex.Message)
-                    End Try
-                End Using
-            End While
-        Catch ex As SocketException
-        Catch ex As ObjectDisposedException
-        End Try
-    End Sub
-
     Private Shared Function Leggi(flusso As NetworkStream) As String
         Dim buffer(4095) As Byte
         Dim n As Integer = flusso.Read(buffer, 0, buffer.Length)
@@ -70,7 +43,8 @@ Public Class TerminalePos
         flusso.Write(b, 0, b.Length)
     End Sub
 
-    Private Sub Servi(flusso As NetworkStream)
+    Protected Overrides Sub Servi(client As TcpClient)
+        Dim flusso As NetworkStream = client.GetStream()
         flusso.ReadTimeout = 10000
         Dim richiesta As String = Leggi(flusso)
         If richiesta = "" Then Return

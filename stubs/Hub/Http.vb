@@ -34,15 +34,12 @@ Public Class RichiestaHttp
     End Sub
 End Class
 
-Public Class ServerHttp
+''' <summary>A TCP service on 127.0.0.1 serving each client on its own thread until stopped.</summary>
+Public MustInherit Class ServizioTcp
     Private ReadOnly _listener As TcpListener
-    Private ReadOnly _gestore As Action(Of RichiestaHttp)
-    Private ReadOnly _certificato As X509Certificate2
 
-    Public Sub New(porta As Integer, gestore As Action(Of RichiestaHttp), Optional certificato As X509Certificate2 = Nothing)
+    Protected Sub New(porta As Integer)
         _listener = New TcpListener(IPAddress.Loopback, porta)
-        _gestore = gestore
-        _certificato = certificato
     End Sub
 
     Public Sub Start()
@@ -59,7 +56,15 @@ Public Class ServerHttp
         Try
             While True
                 Dim client As TcpClient = _listener.AcceptTcpClient()
-                Dim t As New Thread(Sub() Servi(client)) With {.IsBackground = True}
+                Dim t As New Thread(Sub()
+                                        Using client
+                                            Try
+                                                Servi(client)
+                                            Catch ex As Exception
+                                                Console.WriteLine(ex.Message)
+                                            End Try
+                                        End Using
+                                    End Sub) With {.IsBackground = True}
                 t.Start()
             End While
         Catch ex As SocketException
@@ -67,38 +72,47 @@ Public Class ServerHttp
         End Try
     End Sub
 
-    Private Sub Servi(client As TcpClient)
-        Try
-            Using client
-                Dim flusso As IO.Stream = client.GetStream()
-                If _certificato IsNot Nothing Then
-                    Dim ssl As New SslStream(flusso)
-                    ssl.AuthenticateAsServer(_certificato)
-                    flusso = ssl
-                End If
-                Dim r As New RichiestaHttp With {.Flusso = flusso}
-                Dim testa() As String = LeggiTesta(flusso).Split({vbCrLf}, StringSplitOptions.None)
-                Dim prima() As String = testa(0).Split(" "c)
-                r.Metodo = prima(0)
-                Dim q As Integer = prima(1).IndexOf("?"c)
-                r.Percorso = Uri.UnescapeDataString(If(q < 0, prima(1), prima(1).Substring(0, q)))
-                If q >= 0 Then LeggiCampi(prima(1).Substring(q + 1), r.Query)
-                Dim lunghezza As Integer = 0
-                For Each h As String In testa.Skip(1)
-                    If h.StartsWith("Content-Length:", StringComparison.OrdinalIgnoreCase) Then lunghezza = CInt(h.Substring(15).Trim())
-                Next
-                Dim corpo(lunghezza - 1) As Byte
-                Dim letti As Integer = 0
-                While letti < lunghezza
-                    Dim n As Integer = flusso.Read(corpo, letti, lunghezza - letti)
-                    If n = 0 Then Exit While
-                    letti += n
-                End While
-                r.Corpo = Encoding.UTF8.GetString(corpo, 0, letti)
-                _gestore(r)
-            End Using
-        Catch ex As Exception
-        End Try
+    Protected MustOverride Sub Servi(client As TcpClient)
+End Class
+
+Public Class ServerHttp
+    Inherits ServizioTcp
+    Private ReadOnly _gestore As Action(Of RichiestaHttp)
+    Private ReadOnly _certificato As X509Certificate2
+
+    Public Sub New(porta As Integer, gestore As Action(Of RichiestaHttp), Optional certificato As X509Certificate2 = Nothing)
+        MyBase.New(porta)
+        _gestore = gestore
+        _certificato = certificato
+    End Sub
+
+    Protected Overrides Sub Servi(client As TcpClient)
+        Dim flusso As IO.Stream = client.GetStream()
+        If _certificato IsNot Nothing Then
+            Dim ssl As New SslStream(flusso)
+            ssl.AuthenticateAsServer(_certificato)
+            flusso = ssl
+        End If
+        Dim r As New RichiestaHttp With {.Flusso = flusso}
+        Dim testa() As String = LeggiTesta(flusso).Split({vbCrLf}, StringSplitOptions.None)
+        Dim prima() As String = testa(0).Split(" "c)
+        r.Metodo = prima(0)
+        Dim q As Integer = prima(1).IndexOf("?"c)
+        r.Percorso = Uri.UnescapeDataString(If(q < 0, prima(1), prima(1).Substring(0, q)))
+        If q >= 0 Then LeggiCampi(prima(1).Substring(q + 1), r.Query)
+        Dim lunghezza As Integer = 0
+        For Each h As String In testa.Skip(1)
+            If h.StartsWith("Content-Length:", StringComparison.OrdinalIgnoreCase) Then lunghezza = CInt(h.Substring(15).Trim())
+        Next
+        Dim corpo(lunghezza - 1) As Byte
+        Dim letti As Integer = 0
+        While letti < lunghezza
+            Dim n As Integer = flusso.Read(corpo, letti, lunghezza - letti)
+            If n = 0 Then Exit While
+            letti += n
+        End While
+        r.Corpo = Encoding.UTF8.GetString(corpo, 0, letti)
+        _gestore(r)
     End Sub
 
     Private Shared Function LeggiTesta(flusso As IO.Stream) As String

@@ -17,6 +17,7 @@ Public Class Casse
     ''' <summary>Logs the register in, opens its settings dialog from Config, fills it and saves.</summary>
     Private Sub Configura(chiave As String, dialogo As Type, campi As Dictionary(Of String, String))
         Impostazioni("key=" & chiave, "[Interfaccia]", "nomecassa=Cassa")
+        variabili.tipoCassa = TipoCassa.NONDEFINITO ' as in a new process
         Avvia()
         Attendi(Function() Finestra.refresha_cassa AndAlso variabili.tipoCassa <> TipoCassa.NONDEFINITO, "the login")
         Ui(Sub() Finestra.ConfigCassaButton.PerformClick())

@@ -16,6 +16,7 @@ Public Class Rete
 
     Private Shared Function Dialogo(Of T As Form)(chiave As String, ParamArray righe As String()) As T
         Impostazioni({"key=" & chiave, "[Interfaccia]", "nomecassa=Cassa"}.Concat(righe).ToArray())
+        variabili.tipoCassa = TipoCassa.NONDEFINITO ' as in a new process
         Avvia()
         Attendi(Function() Finestra.refresha_cassa AndAlso variabili.tipoCassa <> TipoCassa.NONDEFINITO, "the login")
         Ui(Sub() Finestra.ConfigCassaButton.PerformClick())
