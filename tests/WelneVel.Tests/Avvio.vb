@@ -10,6 +10,7 @@ Public Class Avvio
         Assert.That(Ini("General", "port"), Iz.EqualTo("80"))
         Assert.That(Ini("General", "key"), Iz.EqualTo("inserire key"))
         Assert.That(Ini("General", "log"), Iz.EqualTo("False"))
+        Assert.That(Ui(Function() Finestra.Visible), "without an update server the window stays open")
         Assert.That(Ui(Function() Finestra.AddCassaButton.Visible AndAlso Finestra.AddZebraButton.Visible AndAlso Not Finestra.DeleteTermicaButton.Visible))
 
         Impostazioni("[Interfaccia]", "nometermica=Termica banco")
