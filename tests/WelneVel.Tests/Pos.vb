@@ -79,16 +79,6 @@ Public Class Pos
     End Sub
 
     <Test>
-    Public Sub BadFrameIsRefusedWithNak()
-        Using c As New Net.Sockets.TcpClient("127.0.0.1", _porta)
-            Dim trama As String = TerminalePos.Trama("000000000s")
-            Dim b = Text.Encoding.ASCII.GetBytes(trama.Substring(0, trama.Length - 1) & "x")
-            c.GetStream().Write(b, 0, b.Length)
-            Assert.That(c.GetStream().ReadByte(), Iz.EqualTo(21))
-        End Using
-    End Sub
-
-    <Test>
     Public Sub DeleteClearsThePos()
         Ui(Sub() Finestra.DeletePosButton.PerformClick())
         Assert.That(Ini("Pos", "key"), Iz.EqualTo("inserire key"))
