@@ -4,6 +4,7 @@ Public Class Avvio
 
     <Test>
     Public Sub StartCreatesSettingsAndShowsEachPanel()
+        Esci()
         File.Delete("settings.ini")
         Avvia()
         Assert.That(Ini("General", "server"), Iz.EqualTo("cloud.server.example"))

@@ -52,6 +52,7 @@ Public Class Dymo
     Public Sub DeleteClearsTheDymo()
         Impostazioni("[Dymo]", "key=K-DYMO", "nome=LabelWriter 550", "[Interfaccia]", "nomedymo=Dymo magazzino")
         Avvia()
+        Attendi(Function() Finestra.refresha_dymo, "the login")
         Ui(Sub() Finestra.DeleteDymoButton.PerformClick())
         Assert.That(Ini("Dymo", "key"), Iz.EqualTo("inserire key"))
         Assert.That(Ini("Dymo", "nome"), Iz.EqualTo("inserire nome"))
