@@ -21,7 +21,8 @@ fi
 cp $keys/hub.pfx tests/WelneVel.Tests/dati/hub.pfx
 dotnet build tests/WelneVel.Tests -c Release -v q -nologo -clp:ErrorsOnly
 out=tests/WelneVel.Tests/bin/Release/net48
-runner=$(find ~/.nuget/packages/nunit.consolerunner -name nunit3-console.exe | head -n 1)
+packages=$(dotnet nuget locals global-packages --list | sed 's/^global-packages: *//')
+runner=$(find "$packages/nunit.consolerunner" -name nunit3-console.exe | head -n 1)
 set +e
 for try in 1 2; do
     ( cd "$out" && MONO_IOMAP=all xvfb-run -a -s "-screen 0 1024x768x24" mono "$runner" WelneVel.Tests.dll --inprocess --result=TestResult.xml "$@" ) 2>&1 | tee /tmp/welnevel-tests.log

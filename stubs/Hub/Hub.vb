@@ -64,7 +64,7 @@ Public Class HubServer
             destinatari = destinatari.ToList()
         End SyncLock
         For Each c As ConnessioneHub In destinatari
-            Messaggio(c, New JObject(New JProperty("H", "DortadorHub"), New JProperty("M", metodo), New JProperty("A", JArray.FromObject(args))))
+            Comando(c, metodo, JArray.FromObject(args))
         Next
         Return destinatari.Count
     End Function
@@ -76,7 +76,9 @@ Public Class HubServer
         End SyncLock
     End Function
 
-    Private Sub Messaggio(c As ConnessioneHub, m As JObject)
+    ''' <summary>Calls hub method metodo on the client of connection c, as the next message of its stream.</summary>
+    Private Shared Sub Comando(c As ConnessioneHub, metodo As String, args As JArray)
+        Dim m As New JObject(New JProperty("H", "DortadorHub"), New JProperty("M", metodo), New JProperty("A", args))
         Try
             c.Cursore += 1
             Evento(c, New JObject(New JProperty("C", c.Cursore.ToString()), New JProperty("M", New JArray(m))).ToString(Formatting.None))
@@ -165,11 +167,11 @@ Public Class HubServer
         Dim tipo As String = metodo.Substring(5)
         Dim valori As String() = Dispositivo(chiave, tipo)
         If valori Is Nothing Then
-            Messaggio(c, New JObject(New JProperty("H", "DortadorHub"), New JProperty("M", "loginErrato" & tipo), New JProperty("A", New JArray("Chiave " & chiave & " non valida"))))
+            Comando(c, "loginErrato" & tipo, New JArray("Chiave " & chiave & " non valida"))
             Return
         End If
         Dim a As New JArray(valori.Select(Function(v) If(IsNumeric(v) AndAlso Not v.Contains("."), CObj(CLng(v)), CObj(v))))
-        Messaggio(c, New JObject(New JProperty("H", "DortadorHub"), New JProperty("M", "loginConfirmed" & If(tipo = "Cassa", "", tipo)), New JProperty("A", a)))
+        Comando(c, "loginConfirmed" & If(tipo = "Cassa", "", tipo), a)
         SyncLock _connessioni
             If Not _chiavi.ContainsKey(chiave) Then _chiavi(chiave) = New List(Of ConnessioneHub)
             _chiavi(chiave).RemoveAll(Function(x) x.Chiusa.WaitOne(0))
