@@ -21,11 +21,7 @@ Public Class Casse
         Avvia()
         Attendi(Function() Finestra.refresha_cassa AndAlso variabili.tipoCassa <> TipoCassa.NONDEFINITO, "the login")
         Ui(Sub() Finestra.ConfigCassaButton.PerformClick())
-        Dim f As Form = Nothing
-        Attendi(Function()
-                    f = Ui(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.GetType() Is dialogo))
-                    Return f IsNot Nothing
-                End Function, dialogo.Name)
+        Dim f As Form = Modulo(dialogo)
         For Each c In campi
             Ui(Sub()
                    Dim controllo As Control = f.Controls.Find(c.Key, True).Single()

@@ -9,12 +9,8 @@ Public Class Chiavi
     ''' <summary>Add button, key typed in the Impostazioni form, Save; returns that form.</summary>
     Public Shared Function AggiungiChiave(tipo As String, chiave As String) As Form
         Ui(Sub() CType(Controllo(Finestra, "Add" & tipo & "Button"), Button).PerformClick())
-        Dim modulo As Type = GetType(MainPageClient).Assembly.GetType("WelneVel.Impostazioni" & tipo, True, True)
-        Dim f As Form = Nothing
-        Attendi(Function()
-                    f = Ui(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.GetType() Is modulo))
-                    Return f IsNot Nothing
-                End Function, modulo.Name)
+        Dim impostazioni As Type = GetType(MainPageClient).Assembly.GetType("WelneVel.Impostazioni" & tipo, True, True)
+        Dim f As Form = Modulo(impostazioni)
         Ui(Sub() Controllo(f, "EntryKey").Text = chiave)
         Ui(Sub() CType(Controllo(f, "SaveButton"), Button).PerformClick())
         Return f
@@ -37,7 +33,7 @@ Public Class Chiavi
         Impostazioni()
         Avvia()
         AggiungiChiave(tipo, chiave)
-        Attendi(Function() Ui(Function() Application.OpenForms.Cast(Of Form).Any(Function(x) x.GetType() Is seguente)), seguente.Name)
+        Modulo(seguente)
         Assert.That(Ini(sezione, "key"), Iz.EqualTo(chiave))
         Assert.That(Ini("Interfaccia", "nome" & tipo.ToLower()), Iz.EqualTo(nome))
         Assert.That(Hub.Chiamate("login" & tipo).Last()(0).ToString(), Iz.EqualTo(chiave))

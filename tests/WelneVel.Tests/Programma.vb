@@ -125,11 +125,16 @@ Public Class Programma
 
     ''' <summary>Waits for an open form of type T.</summary>
     Public Shared Function Modulo(Of T As Form)() As T
-        Dim f As T = Nothing
+        Return CType(Modulo(GetType(T)), T)
+    End Function
+
+    ''' <summary>Waits for an open form of the given type.</summary>
+    Public Shared Function Modulo(tipo As Type) As Form
+        Dim f As Form = Nothing
         Attendi(Function()
-                    f = Ui(Function() Application.OpenForms.OfType(Of T)().FirstOrDefault())
+                    f = Ui(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.GetType() Is tipo))
                     Return f IsNot Nothing
-                End Function, GetType(T).Name)
+                End Function, tipo.Name)
         Return f
     End Function
 
