@@ -357,12 +357,13 @@ Partial Public Class MainPageClient
     Private Sub NotifyIcon1_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles NotifyIcon1.MouseClick
         portaInPrimoPiano()
     End Sub
-    Private Sub ImpostazioniToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles apriToolStripMenuItem1.DoubleClick
+    Private Sub ImpostazioniToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles apriToolStripMenuItem1.Click
         portaInPrimoPiano()
     End Sub
     Private Sub EsciToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles EsciToolStripMenuItem1.Click
         ' Set before Close so it is already True when the form's closing events run.
         uscita = True
+        NotifyIcon1.Dispose()
         Me.Close()
     End Sub
 
@@ -395,6 +396,7 @@ Partial Public Class MainPageClient
 
     Private Sub EsciToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles EsciToolStripMenuItem.Click
         uscita = True
+        NotifyIcon1.Dispose()
         Me.Close()
     End Sub
 

@@ -18,7 +18,7 @@ Public Class Aggiornamento
         End Using
     End Sub
 
-    Private Shared Function Certificato() As Security.Cryptography.X509Certificates.X509Certificate2
+    Public Shared Function Certificato() As Security.Cryptography.X509Certificates.X509Certificate2
         Return New Security.Cryptography.X509Certificates.X509Certificate2(Path.Combine(Cartella, "hub.pfx"), "")
     End Function
 

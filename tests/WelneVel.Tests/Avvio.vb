@@ -22,16 +22,28 @@ Public Class Avvio
     End Sub
 
     <Test>
-    Public Sub CloseHidesToTrayIconRestoresEsciEnds()
-        Impostazioni()
+    Public Sub CloseHidesToTrayIconOrApriRestoresEsciEnds()
+        Impostazioni("[Interfaccia]", "nometermica=Termica banco")
         Avvia()
-        Ui(Sub() Finestra.Close())
-        Assert.That(Ui(Function() Finestra.Visible), Iz.False)
-        Ui(Sub() GetType(NotifyIcon).GetMethod("OnMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
-               Invoke(Finestra.NotifyIcon1, {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)}))
-        Assert.That(Ui(Function() Finestra.Visible), Iz.True)
-        Ui(Sub() Finestra.EsciToolStripMenuItem1.PerformClick())
-        Assert.That(Terminato.WaitOne(10000), Iz.True)
+        ' An update server that answers only after the start: closing must not ask about it.
+        Hub.ServiAggiornamento(443, "99-0-0", Nothing, Aggiornamento.Certificato())
+        Try
+            Finestra.BeginInvoke(New Action(Sub() Finestra.Close()))
+            Attendi(Function() Not Ui(Function() Finestra.Visible), "the tray")
+            Ui(Sub() GetType(NotifyIcon).GetMethod("OnMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                   Invoke(Finestra.NotifyIcon1, {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)}))
+            Assert.That(Ui(Function() Finestra.Visible), Iz.True)
+            Finestra.BeginInvoke(New Action(Sub() Finestra.Close()))
+            Attendi(Function() Not Ui(Function() Finestra.Visible), "the tray")
+            Ui(Sub() Finestra.apriToolStripMenuItem1.PerformClick())
+            Assert.That(Ui(Function() Finestra.Visible AndAlso Finestra.ConfigTermicaButton.Visible AndAlso Finestra.DeleteTermicaButton.Visible), Iz.True)
+            Assert.That(Ui(Function() Application.OpenForms.Cast(Of Form).Any(Function(x) x.GetType().Name = "MessageBoxForm")), Iz.False, "no update question")
+            Ui(Sub() Finestra.EsciToolStripMenuItem1.PerformClick())
+            Assert.That(Terminato.WaitOne(10000), Iz.True)
+        Finally
+            Hub.Stop()
+            AvviaHub()
+        End Try
     End Sub
 
     <Test>
