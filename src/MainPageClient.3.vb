@@ -326,6 +326,8 @@ Partial Public Class MainPageClient
 
     Sub CancellaCassa()
 
+        If connectionCassa IsNot Nothing Then connectionCassa.Stop()
+        TimerCassa.Stop()
         myHubCassa = Nothing
         strErroreCassa = ""
         ' === azzero key. Parte client non associato

@@ -84,6 +84,8 @@ Partial Public Class MainPageClient
 
     Public Sub CancellaTermica()
         printer = Nothing
+        If connectionTermica IsNot Nothing Then connectionTermica.Stop()
+        TimerTermica.Stop()
         myHubTermica = Nothing
         strErroreTermica = ""
 

@@ -143,6 +143,8 @@ Partial Public Class MainPageClient
     ''' so the next panel pass shows only the Add button.
     ''' </summary>
     Public Sub CancellaDymo()
+        If connectionDymo IsNot Nothing Then connectionDymo.Stop()
+        TimerDymo.Stop()
         myHubDymo = Nothing
         Printers = Nothing
         strErroreDymo = ""
@@ -153,7 +155,7 @@ Partial Public Class MainPageClient
         FileIniUtils.IniWrite(percorsoFileIni, "Dymo", "nome", "inserire nome", False)
         nomeDymo = ""
         FileIniUtils.IniWrite(percorsoFileIni, "Interfaccia", "nomedymo", "", False)
-        ' With this False, TimerDymo ticks call connettiDymo instead of refreshaDymo.
+        ' TimerDymo stays stopped until Add calls connettiDymo again.
         refresha_dymo = False
         strErroreDymo = ""
         refresha_interfaccia = True
@@ -197,6 +199,8 @@ Partial Public Class MainPageClient
     ''' </summary>
     Public Sub CancellaPos()
         funzioniPOS.client = Nothing
+        If connectionPos IsNot Nothing Then connectionPos.Stop()
+        TimerPos.Stop()
         myHubPos = Nothing
         strErrorePos = ""
         FileIniUtils.IniWrite(percorsoFileIni, "Pos", "key", "inserire key", False)
@@ -214,6 +218,8 @@ Partial Public Class MainPageClient
     End Sub
 
     Public Sub CancellaZebra()
+        If connectionZebra IsNot Nothing Then connectionZebra.Stop()
+        TimerZebra.Stop()
         myHubZebra = Nothing
         strErroreZebra = ""
         ' ip and port are set in memory to the same placeholder text written below. Only the key

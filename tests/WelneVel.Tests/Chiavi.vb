@@ -45,8 +45,18 @@ Public Class Chiavi
         Attendi(Function() Ui(Function() Controllo(Finestra, "Add" & tipo & "Button").Visible), "the Add button")
         Assert.That(Ini(sezione, "key"), Iz.EqualTo("inserire key"))
         Assert.That(Ini("Interfaccia", "nome" & tipo.ToLower()), Iz.Empty)
+        ' No connection or timer is left to log in with the placeholder key or run the old key's commands.
+        Dim timer = CType(GetType(MainPageClient).GetProperty("Timer" & tipo, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Finestra), System.Windows.Forms.Timer)
+        Assert.That(Ui(Function() timer.Enabled), Iz.False)
+        Assert.That(CallByName(Finestra, "connection" & tipo, CallType.Get).State, Iz.EqualTo(Microsoft.AspNet.SignalR.Client.ConnectionState.Disconnected))
+        Dim accessi As Integer = Hub.Chiamate("login" & tipo).Count
+        AggiungiChiave(tipo, chiave)
+        Modulo(seguente)
+        Assert.That(Hub.Chiamate("login" & tipo).Count, Iz.EqualTo(accessi + 1))
+        Assert.That(Ui(Function() timer.Enabled), Iz.True)
+        ChiudiModuli()
         Avvia()
-        Assert.That(Ui(Function() Controllo(Finestra, "Add" & tipo & "Button").Visible AndAlso Controllo(Finestra, "LabelNome" & tipo).Text = ""))
+        Attendi(Function() Ui(Function() Controllo(Finestra, "Delete" & tipo & "Button").Visible AndAlso Controllo(Finestra, "LabelNome" & tipo).Text = nome), "the panel after a new start")
     End Sub
 
     <Test>
