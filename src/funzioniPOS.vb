@@ -6,8 +6,8 @@ Imports Newtonsoft.Json
 
 
 ''' <summary>
-''' All state is Shared, so the class serves one terminal exchange at a time. Results of an earlier
-''' operation stay in the fields until overwritten.
+''' All state is Shared, so the class serves one terminal exchange at a time. A payment or status
+''' request empties its result fields first; the other results stay until overwritten.
 ''' </summary>
 Public Class funzioniPOS
 
@@ -89,7 +89,8 @@ Public Class funzioniPOS
         LRC = "0"
         message = ""
         terminalIdresponse = ""
-        stream.Close()
+        ' stream is Nothing when no connection has succeeded yet.
+        If stream IsNot Nothing Then stream.Close()
         client.Close()
         client = Nothing
         GC.Collect()
@@ -136,7 +137,7 @@ Public Class funzioniPOS
                             If System.Linq.Enumerable.ElementAt(message, 12) = "0" Then  ' controllore la risposta 0 3 corretta
                                 payment_result = "Transazione approvata"
                                 ' The first tag found anywhere in the reply decides the type. With
-                                ' none found, transaction_type keeps its previous value.
+                                ' none found, transaction_type stays empty.
                                 If message.Contains("ICC") Then
                                     transaction_type = "chip card"
                                 ElseIf message.Contains("MAG") Then
@@ -299,8 +300,8 @@ Public Class funzioniPOS
                 rispostaPagamento.sequentialNumber = funzioniPOS.sequential_number
             End If
             funzioniPOS.risposta_completa_pagamento = JsonConvert.SerializeObject(rispostaPagamento)
-        ElseIf Object.Equals(funzioniPOS.operation_type, "status") Then
-            ' Needs datetime_status to hold ten characters, since this runs outside the Try.
+        ElseIf Object.Equals(funzioniPOS.operation_type, "status") AndAlso funzioniPOS.datetime_status <> "" Then
+            ' Only a status reply that was read sets the ten characters.
             ' "0502241430" becomes "05/02/24 14:30".
             Dim day As String = funzioniPOS.datetime_status.Substring(0, 2)
             Dim month As String = funzioniPOS.datetime_status.Substring(2, 2)
@@ -480,6 +481,15 @@ Public Class funzioniPOS
     End Function
 
     Shared Async Sub PaymentPOS(ByVal terminalID As String, ByVal ecrID As String, ByVal amountToPay As Double, ByVal textPrinted As String)
+        payment_result = ""
+        risposta_completa_pagamento = ""
+        transaction_type = ""
+        transaction_datetime = ""
+        card_type = ""
+        pan_card = ""
+        id_acquire = ""
+        stan_number = ""
+        sequential_number = ""
 
         ' Both IDs must be exactly 8 characters, and the amount must be above 0 and at most
         ' 999999.99 so it fits the six integer digits of the amount field. Otherwise nothing is
@@ -523,6 +533,8 @@ Public Class funzioniPOS
     End Sub
 
     Shared Async Sub StatusPOS(ByVal terminalID As String)
+        status_pos = ""
+        datetime_status = ""
 
         If terminalID.Length = 8 Then
             Dim operation_code As String = "s"

@@ -79,6 +79,33 @@ Public Class Pos
     End Sub
 
     <Test>
+    Public Sub UnansweredPaymentAndStatusReportEmptyResultsAndTheProgramGoesOn()
+        Dim pagamenti As Integer = Hub.Chiamate("riceviPagamentoPos").Count, stati As Integer = Hub.Chiamate("riceviStatoPos").Count
+        Hub.Invia("pagamentoPos", "K-POS", "ACC1", "POS1", "U1", 12.5, "Vendita")
+        Attendi(Function() Hub.Chiamate("riceviPagamentoPos").Count = pagamenti + 1, "the approved payment")
+        Hub.Invia("statusPos", "K-POS", "ACC1", "POS1")
+        Attendi(Function() Hub.Chiamate("riceviStatoPos").Count = stati + 1, "the status")
+        _terminale.Stop()
+
+        Hub.Invia("pagamentoPos", "K-POS", "ACC1", "POS1", "U1", 3, "Vendita")
+        Attendi(Function() Hub.Chiamate("riceviPagamentoPos").Count = pagamenti + 2, "the unanswered payment")
+        Dim r = Hub.Chiamate("riceviPagamentoPos").Last()
+        Assert.That(r(3).ToString(), Iz.Empty)
+        Assert.That(r(4).ToString(), Does.Not.Contain("000001"))
+        funzioniPOS.stream = Nothing ' as in a new process, where no connection has succeeded yet
+        Hub.Invia("statusPos", "K-POS", "ACC1", "POS1")
+        Attendi(Function() Hub.Chiamate("riceviStatoPos").Count = stati + 2, "the unanswered status")
+        Assert.That(Hub.Chiamate("riceviStatoPos").Last()(2).ToString(), Iz.Empty)
+
+        _terminale.Start()
+        Hub.Invia("pagamentoPos", "K-POS", "ACC1", "POS1", "U1", 4, "Vendita")
+        Attendi(Function() Hub.Chiamate("riceviPagamentoPos").Count = pagamenti + 3, "the payment once the terminal answers")
+        r = Hub.Chiamate("riceviPagamentoPos").Last()
+        Assert.That(r(3).ToString(), Iz.EqualTo("Transazione approvata"))
+        Assert.That(Newtonsoft.Json.Linq.JObject.Parse(r(4).ToString())("stanNumber").ToString(), Iz.EqualTo("000002"))
+    End Sub
+
+    <Test>
     Public Sub DeleteClearsThePos()
         Ui(Sub() Finestra.DeletePosButton.PerformClick())
         Assert.That(Ini("Pos", "key"), Iz.EqualTo("inserire key"))
