@@ -96,6 +96,8 @@ Partial Public Class MainPageClient
                 dymoSDKLabel.UpdateLabelObject(LabelObjectTestoPrezzo1, row.TESTOPREZZO)
                 If row.TESTOPREZZOSALDO <> "NO" Then
                     dymoSDKLabel.UpdateLabelObject(LabelObjectTestoPrezzoSaldo, row.TESTOPREZZOSALDO)
+                Else
+                    dymoSDKLabel.UpdateLabelObject(LabelObjectTestoPrezzoSaldo, "")
                 End If
                 If LogIni Then    ' Se attivo scrive le impostazioni nel Log
                     contatore_et_print += 1
@@ -147,6 +149,8 @@ Partial Public Class MainPageClient
                 dymoSDKLabel.UpdateLabelObject(LabelObjectTestoPrezzo1, row.TESTOPREZZO)
                 If row.TESTOPREZZOSALDO <> "NO" Then
                     dymoSDKLabel.UpdateLabelObject(LabelObjectTestoPrezzoSaldo, row.TESTOPREZZOSALDO)
+                Else
+                    dymoSDKLabel.UpdateLabelObject(LabelObjectTestoPrezzoSaldo, "")
                 End If
                 If LogIni Then    ' Se attivo scrive le impostazioni nel Log
                     contatore_et_print += 1
@@ -198,6 +202,8 @@ Partial Public Class MainPageClient
                 dymoSDKLabel.UpdateLabelObject(LabelObjectTestoPrezzo1, row.TESTOPREZZO)
                 If row.TESTOPREZZOSALDO <> "NO" Then
                     dymoSDKLabel.UpdateLabelObject(LabelObjectTestoPrezzoSaldo, row.TESTOPREZZOSALDO)
+                Else
+                    dymoSDKLabel.UpdateLabelObject(LabelObjectTestoPrezzoSaldo, "")
                 End If
                 If LogIni Then    ' Se attivo scrive le impostazioni nel Log
                     contatore_et_print += 1

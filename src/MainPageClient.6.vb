@@ -372,6 +372,7 @@ Partial Public Class MainPageClient
         dati_middle = Nothing
         div_line_tot = Nothing
         pag_mod_imp = Nothing
+        dati_pagamenti = Nothing
         dati_pagamenti_ordine = Nothing
         dati_pied = Nothing
         dati_stampa = Nothing

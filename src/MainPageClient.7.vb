@@ -111,7 +111,8 @@ Partial Public Class MainPageClient
             dati_card_final = Nothing
             If LogIni Then scriviLog.ScriviLogTx("PrintMyGiftCard - fine")
         Catch ex As Exception
-
+            ' Nothing was sent, and the next receipt starts empty all the same.
+            dati_card_final = Nothing
         End Try
     End Sub
 

@@ -120,6 +120,23 @@ Public Class Termica
     End Sub
 
     <Test>
+    Public Sub SaleAfterAnOrderPrintsOnlyItsOwnPayments()
+        Hub.Invia("stampaOrdineTermica", "K-TERMICA", File.ReadAllText("ordine.json"))
+        Stampato("Acconto pagato", "[CUT]")
+        File.Delete(_file & ".txt")
+        Hub.Invia("stampaDocumentoTermica", "K-TERMICA", File.ReadAllText("scontrino.json"))
+        StringAssert.DoesNotContain("Acconto", Stampato("Vendita al banco n. 0005", "[CUT]"))
+    End Sub
+
+    <Test>
+    Public Sub GoodGiftCardAfterABadOnePrintsOnlyItsOwnText()
+        Hub.Invia("stampaGiftCard", "K-TERMICA", "[""CARTA ERRATA"",""FEED|due""]")
+        Threading.Thread.Sleep(1000)
+        Hub.Invia("stampaGiftCard", "K-TERMICA", File.ReadAllText("giftcard.json"))
+        StringAssert.DoesNotContain("CARTA ERRATA", Stampato("GIFT CARD", "[CUT]"))
+    End Sub
+
+    <Test>
     Public Sub DeleteClearsThePrinter()
         Ui(Sub() Finestra.DeleteTermicaButton.PerformClick())
         Assert.That(Finestra.printer, Iz.Null)
