@@ -178,8 +178,7 @@ Partial Public Class MainPageClient
                     nomefile = FileIO.FileSystem.CombinePath(olivettiPath, "scontr_" & IDAccesso & ".txt")
                 End If
                 If olivettiNomeFileRis = "" Then
-                    Dim outputLines As String() = Split(nomefile, "\")
-                    olivettiNomeFileRis = outputLines.Last
+                    olivettiNomeFileRis = Path.GetFileName(nomefile)
                 End If
             Case TipoCassa.RCH
                 If Not RCHNomeFile = "" Then
@@ -208,6 +207,8 @@ Partial Public Class MainPageClient
                 pathWposStartFile = pathWposStartFile & ".txt"
             End If
         End If
+        ' OnCreatedFileDitron writes the last-receipt request into this same command file.
+        nomefile1 = nomefile
 
 
 

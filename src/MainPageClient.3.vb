@@ -535,7 +535,7 @@ Partial Public Class MainPageClient
             If LogIni Then    ' Se attivo scrive le impostazioni nel Log
                 ScriviLogTx("OnCreatedFileDitron - scontrino e' andato a buon fine!")
             End If
-            path_percorso_file_esito_ditron = ditronPath & ditronNomeFile
+            path_percorso_file_esito_ditron = nomefile1
 
             Dim info_codice_10 = "INFO CODICE=10, FILE='" & ditronPath & "/" & nomeFileUltimoScontrinoDitron & "'"
 

@@ -43,17 +43,19 @@ Public Class Casse
         Return r(2).ToString()
     End Function
 
-    <TestCase("K-CASSA", "Olivetti", GetType(ImpostazioniOlivetti), "1001", "0001", "0002")>
-    <TestCase("K-DITRON", "Ditron", GetType(ImpostazioniDitron), "2001", "0012-0001", "0012-0002")>
-    <TestCase("K-RCH", "RCH", GetType(ImpostazioniRCH), "3001", "0012-0001", "0012-0002")>
-    <TestCase("K-WPOS", "WPOS", GetType(ImpostazioniWPOS), "4001", "0001", "0002")>
-    Public Sub ReceiptFileIsPrintedAndItsNumberReported(chiave As String, sezione As String, dialogo As Type, id As Integer, primo As String, secondo As String)
+    <TestCase("K-CASSA", "Olivetti", GetType(ImpostazioniOlivetti), "1001", "0001", "0002", "scontrino.txt", "esito.txt")>
+    <TestCase("K-CASSA", "Olivetti", GetType(ImpostazioniOlivetti), "1101", "0001", "0002", "", "")>
+    <TestCase("K-DITRON", "Ditron", GetType(ImpostazioniDitron), "2001", "0012-0001", "0012-0002", "scontrino.txt", "esito.txt")>
+    <TestCase("K-DITRON", "Ditron", GetType(ImpostazioniDitron), "2101", "0012-0001", "0012-0002", "", "esito.txt")>
+    <TestCase("K-RCH", "RCH", GetType(ImpostazioniRCH), "3001", "0012-0001", "0012-0002", "scontrino.txt", "")>
+    <TestCase("K-WPOS", "WPOS", GetType(ImpostazioniWPOS), "4001", "0001", "0002", "", "")>
+    Public Sub ReceiptFileIsPrintedAndItsNumberReported(chiave As String, sezione As String, dialogo As Type, id As Integer, primo As String, secondo As String, nomeFile As String, nomeFileRis As String)
         Dim cartella As String = NuovaCartella(sezione.ToLower() & id), esiti As String = NuovaCartella(sezione.ToLower() & id & "-ris")
         Dim campi As New Dictionary(Of String, String) From {{"labPercorso", cartella}}
         Select Case sezione
             Case "WPOS" : campi.Add("txtChiaveWpos", "WK-123") : campi.Add("dropCom", "2")
-            Case "RCH" : campi.Add("txtNomeFile", "scontrino.txt") : campi.Add("labPercorsoRis", esiti)
-            Case Else : campi.Add("txtNomeFile", "scontrino.txt") : campi.Add("labPercorsoRis", esiti) : campi.Add("txtNomeFileRis", "esito.txt")
+            Case "RCH" : campi.Add("txtNomeFile", nomeFile) : campi.Add("labPercorsoRis", esiti)
+            Case Else : campi.Add("txtNomeFile", nomeFile) : campi.Add("labPercorsoRis", esiti) : campi.Add("txtNomeFileRis", nomeFileRis)
         End Select
         Configura(chiave, dialogo, campi)
         Assert.That(Ini(sezione, "path"), Iz.EqualTo(cartella))
