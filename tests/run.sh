@@ -24,10 +24,10 @@ out=tests/WelneVel.Tests/bin/Release/net48
 packages=$(dotnet nuget locals global-packages --list | sed 's/^global-packages: *//')
 runner=$(find "$packages/nunit.consolerunner" -name nunit3-console.exe | head -n 1)
 set +e
-for try in 1 2; do
+for try in 1 2 3; do
     ( cd "$out" && MONO_IOMAP=all xvfb-run -a -s "-screen 0 1024x768x24" mono "$runner" WelneVel.Tests.dll --inprocess --result=TestResult.xml "$@" ) 2>&1 | tee /tmp/welnevel-tests.log
     rc=${PIPESTATUS[0]}
-    # Mono now and then crashes natively while starting X11 before any test ran: run once more then.
+    # Mono now and then crashes natively while starting X11 before any test ran: run again then.
     grep -q "Test Count:" /tmp/welnevel-tests.log && break
 done
 set -e
