@@ -19,6 +19,7 @@ Public Class ConfiguraTermica
             Await MainPageClient.PrintTestAsync()
             ok = True
         Catch ex As Exception
+            MainPageClient.networkDisconnectionTermica()
             MessageBox.Show("Connessione non riuscita ")
             If LogIni Then scriviLogTx("ButtonConnect_Click - Connessione termica non riuscita - ip: " + ipTermica + " - porta: " + portTermica & " Eccezione:" + ex.ToString)
         End Try

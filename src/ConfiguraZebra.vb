@@ -94,12 +94,12 @@ Public Class ConfiguraZebra
 
             Catch exConn As Exception
                 bool = False
+                If variabili.LogIni Then scriviLog.ScriviLogTx("AddZebraButton_Click - Connessione zebra non riuscita - ip: " & variabili.ipZebra & " - porta: " & variabili.portZebra & " Eccezione:" & exConn.ToString)
                 ' Failure replaces the shared values with placeholder text, and nothing is written
                 ' to the ini file.
                 variabili.ipZebra = "inserire ip"
                 variabili.portZebra = "inserire porta"
                 MessageBox.Show("Connessione non riuscita ")
-                If variabili.LogIni Then scriviLog.ScriviLogTx("AddZebraButton_Click - Connessione zebra non riuscita - ip: " & variabili.ipZebra & " - porta: " & variabili.portZebra & " Eccezione:" & exConn.ToString)
             End Try
 
 
@@ -142,9 +142,8 @@ Public Class ConfiguraZebra
                     'registro nel file ini il nuovo indirizzo usb
                     FileIniUtils.IniWrite(variabili.percorsoFileIni, "Zebra", "usbaddress", variabili.usbaddressZebra, False)
                 End If
-                Me.Close()
-
             End If
+            Me.Close()
 
         End If
 

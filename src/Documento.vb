@@ -235,15 +235,15 @@ Public Class Documento
         End Function
 
         ''' <summary>
-        ''' Returns 0, not the net price, when aliquota is zero or negative, so a zero-rate line
-        ''' gets a gross of 0. With a positive rate it adds the rate to the net price: 100 net at 22
+        ''' Returns the net price itself when aliquota is zero or negative, so a zero-rate line
+        ''' keeps its price. With a positive rate it adds the rate to the net price: 100 net at 22
         ''' gives 100 * 122 / 100 = 122.
         ''' </summary>
         Public Function CalcolaPrezzoIvato(prezzo_netto As Double, aliquota As Double) As Double
             If aliquota > 0 Then
                 Return prezzo_netto * (100 + aliquota) / 100
             Else
-                Return 0
+                Return prezzo_netto
             End If
         End Function
 

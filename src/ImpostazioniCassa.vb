@@ -23,13 +23,13 @@ Public Class ImpostazioniCassa
                 ' attempt as a failure.
                 MainPageClient.strErroreCassa = ""
 
-                ' The placeholder key is saved but never used to connect.
+                ' The placeholder key is saved but never used to connect, nor waited for.
                 If key_cassa <> "inserire key" Then
                     MainPageClient.connettiCassa()
+                    TimerInterfacciaCassa.Enabled = True
+                    TimerInterfacciaCassa.Interval = 10
+                    TimerInterfacciaCassa.Start()
                 End If
-                TimerInterfacciaCassa.Enabled = True
-                TimerInterfacciaCassa.Interval = 10
-                TimerInterfacciaCassa.Start()
 
             Catch ex As Exception
                 MessageBox.Show(ex.ToString)

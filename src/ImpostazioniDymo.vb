@@ -38,13 +38,13 @@ Public Class ImpostazioniDymo
                 ' it.
                 If key_dymo <> "inserire key" Then
                     MainPageClient.connettiDymo()
-                End If
 
-                ' Polls every 20 ms until an error or a printer name appears; with neither, it
-                ' keeps ticking until the form closes.
-                TimerInterfacciaDymo.Enabled = True
-                TimerInterfacciaDymo.Interval = 20
-                TimerInterfacciaDymo.Start()
+                    ' Polls every 20 ms until an error or a printer name appears; with neither, it
+                    ' keeps ticking until the form closes.
+                    TimerInterfacciaDymo.Enabled = True
+                    TimerInterfacciaDymo.Interval = 20
+                    TimerInterfacciaDymo.Start()
+                End If
 
             Catch ex As Exception
                 MessageBox.Show(ex.ToString)

@@ -14,16 +14,15 @@ Public Class ImpostazioniEpson
         TryConnectionLabel.ForeColor = Color.Black
         Task.Delay(1000).Wait()
 
-        ' Applied before the test so the status request uses the chosen protocol; it reaches the
-        ' ini file only on success.
-        protocolloEpson = CheckBoxProtocollo.Checked
+        ' The status request uses the chosen protocol; it is applied and reaches the ini file
+        ' only on success.
         isIpAvailable = IsHostAvailable(TextBoxIp.Text, 10000)
 
         If isIpAvailable Then
             Try
                 ' The status XML is turned into JSON and deserialized; malformed XML or a missing
                 ' element throws into the Catch below.
-                Dim success As String = Newtonsoft.Json.JsonConvert.DeserializeObject(Of WelneVel.RispostaStatusEpson.Root)(ConvertXmlToJson(MainPageClient.GetStatusEpson(TextBoxIp.Text, protocolloEpson))).soapenvEnvelope.soapenvBody.response.success
+                Dim success As String = Newtonsoft.Json.JsonConvert.DeserializeObject(Of WelneVel.RispostaStatusEpson.Root)(ConvertXmlToJson(MainPageClient.GetStatusEpson(TextBoxIp.Text, CheckBoxProtocollo.Checked))).soapenvEnvelope.soapenvBody.response.success
                 ' Convert.ToBoolean accepts "true" or "false" in any case, gives False for Nothing
                 ' and throws on any other text.
                 isIpCorrect = Convert.ToBoolean(success)
@@ -45,6 +44,7 @@ Public Class ImpostazioniEpson
                 Try
                     ' The address is stored only after the printer reported success.
                     ipCassaEpson = TextBoxIp.Text
+                    protocolloEpson = CheckBoxProtocollo.Checked
                     'Aggiorna file ini
                     IniWrite(percorsoFileIni, "Epson", "ip", ipCassaEpson, False)
                     IniWrite(percorsoFileIni, "Epson", "protocollo", protocolloEpson, False)
@@ -57,8 +57,7 @@ Public Class ImpostazioniEpson
             End If
         Else
             MessageBox.Show("Connessione non riuscita, controllare indirizzo ip")
-            ipPos = "inserire ip"
-            portPos = "inserire porta"
+            ipCassaEpson = "inserire ip"
         End If
         ' The form closes after every attempt, whatever the outcome.
         Me.Close()

@@ -30,12 +30,12 @@ Public Class ImpostazioniPOS
                 MainPageClient.strErrorePos = ""
                 If key_pos <> "inserire key" Then
                     MainPageClient.connettiPos()
+
+
+                    TimerInterfacciaPos.Enabled = True
+                    TimerInterfacciaPos.Interval = 20
+                    TimerInterfacciaPos.Start()
                 End If
-
-
-                TimerInterfacciaPos.Enabled = True
-                TimerInterfacciaPos.Interval = 20
-                TimerInterfacciaPos.Start()
 
             Catch ex As Exception
                 MessageBox.Show(ex.ToString)

@@ -36,10 +36,10 @@ Public Class ImpostazioniTermica
                 ' tried with it.
                 If Not key_termica = "inserire key" Then
                     MainPageClient.connettiTermica()
+                    TimerInterfacciaTermica.Enabled = True
+                    TimerInterfacciaTermica.Interval = 20
+                    TimerInterfacciaTermica.Start()
                 End If
-                TimerInterfacciaTermica.Enabled = True
-                TimerInterfacciaTermica.Interval = 20
-                TimerInterfacciaTermica.Start()
             Catch ex As Exception
                 MessageBox.Show(ex.ToString)
             End Try

@@ -27,11 +27,11 @@ Public Class ImpostazioniZebra
             If (variabili.key_zebra <> "inserire key") Then
                 MainPageClient.connettiZebra()
 
+                TimerInterfacciaZebra.Enabled = True
+                ' Polls every 20 ms until an error or a printer name appears.
+                TimerInterfacciaZebra.Interval = 20
+                TimerInterfacciaZebra.Start()
             End If
-            TimerInterfacciaZebra.Enabled = True
-            ' Polls every 20 ms until an error or a printer name appears.
-            TimerInterfacciaZebra.Interval = 20
-            TimerInterfacciaZebra.Start()
         Catch ex As Exception
             MessageBox.Show(ex.ToString())
         End Try

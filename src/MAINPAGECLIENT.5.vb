@@ -42,12 +42,16 @@ Partial Public Class MainPageClient
             destinatario = doc.destinatario.Split(New String() {"<br />"}, StringSplitOptions.RemoveEmptyEntries)
             ' Lines holding only an empty bold tag would otherwise print as blank lines.
             destinatario = destinatario.Where(Function(o) o <> "<b></b>").ToArray
+        Else
+            destinatario = {}
         End If
 
 
         If Not doc.destinazione Is Nothing Then
             destinazione = doc.destinazione.Split(New String() {"<br />"}, StringSplitOptions.RemoveEmptyEntries)
             destinazione = destinazione.Where(Function(o) o <> "<b></b>").ToArray
+        Else
+            destinazione = {}
         End If
 
         Dim r As Byte()
@@ -183,11 +187,11 @@ Partial Public Class MainPageClient
                 ' A non-empty strSconto is what makes the print loop add the separate Sconto line,
                 ' and it is set only here, when scontoperc is above zero.
                 If riga.scontoperc > 0 Then
-                    ' The discount is computed on the line total, quantity included.
-                    net_or_gross_discount = riga.CalcolaValoreSconto(riga.scontoperc, net_or_gross_price)
+                    ' The discount is computed on the printed unit price and taken off it.
+                    net_or_gross_discount = riga.CalcolaValoreSconto(riga.scontoperc, net_or_gross_price_current)
                     net_or_gross_discount = Math.Round(net_or_gross_discount, doc.arrotondamento)
                     strSconto = String.Format("{0:0.00}", net_or_gross_discount * -1)
-                    net_or_gross_price_current = net_or_gross_price_current + net_or_gross_discount
+                    net_or_gross_price_current = net_or_gross_price_current - net_or_gross_discount
                     strPrezzo = String.Format("{0:0.00}", net_or_gross_price_current)
                 End If
             Else
@@ -387,7 +391,7 @@ Partial Public Class MainPageClient
             Dim spa As String = ""
             Dim importo_pagamento As Double = 0
             For Each s In Me.doc.scadenze
-
+                dati_scadenze = Nothing
 
                 If s.statoPagamento = stato_pagamento_rata.pagata Then
 
@@ -479,8 +483,8 @@ Partial Public Class MainPageClient
 
                 End If
 
-                ' dati_scadenze holds only the current installment's line; this appends it to the
-                ' section.
+                ' dati_scadenze holds only the current installment's line, none without a payment mode;
+                ' this appends it to the section.
                 dati_scadenze_write = ByteSplicer.Combine({dati_scadenze_write, dati_scadenze})
                 importo_pagamento = importo_pagamento + s.importo
             Next
@@ -528,17 +532,16 @@ Partial Public Class MainPageClient
 
 
         For Each item In Me.doc.riepilogoIva
-            ' descrizione_iva changes only on zero-rate entries but is printed for every entry, so
-            ' it repeats the latest zero-rate text, or prints an empty line before one is found.
+            ' Only zero-rate entries print their exemption text.
             If item.Aliquota = 0 Then
                 'qua faccio la roba dell'iva
                 Me.descrizione_iva =
                     item.Codice + ": " + item.Descrizione
-            End If
-            If stampa_prezzi = True Then
-                descrizione_iva_write = ByteSplicer.Combine({descrizione_iva_write, e.PrintLine(Me.descrizione_iva)})
-            Else
-                descrizione_iva_write = Nothing
+                If stampa_prezzi = True Then
+                    descrizione_iva_write = ByteSplicer.Combine({descrizione_iva_write, e.PrintLine(Me.descrizione_iva)})
+                Else
+                    descrizione_iva_write = Nothing
+                End If
             End If
 
         Next

@@ -8,7 +8,11 @@ Partial Public Class MainPageClient
 
     Public Async Sub richiestaReso(ByVal xmlRichiesta As String, ByVal idDocumento As Integer)
         requestSoapEpson(xmlRichiesta, variabili.protocolloEpson)
-        Await myHubCassa.Invoke("salvaRisultatoReso", variabili.key_cassa, idDocumento, responseEpson)
+        Try
+            Await myHubCassa.Invoke("salvaRisultatoReso", variabili.key_cassa, idDocumento, responseEpson)
+        Catch ex As Exception
+            scriviLog.ScriviLogTx("richiestaReso - catch " & ex.ToString)
+        End Try
     End Sub
 
     Public Async Sub getStatoEpson(ByVal stringa_vuota As String)
@@ -21,7 +25,7 @@ Partial Public Class MainPageClient
             Await myHubCassa.Invoke("salvaStatusEpson", variabili.key_cassa, statoEpson)
 
         Catch ex As Exception
-
+            scriviLog.ScriviLogTx("getStatoEpson - catch " & ex.ToString)
         End Try
 
     End Sub
@@ -29,7 +33,8 @@ Partial Public Class MainPageClient
     Public Async Function APIRequestDitronAsync(ByVal ipDitron As String, ByVal data As String) As Task(Of String)
         Dim handler As New HttpClientHandler()
 
-        handler.ServerCertificateCustomValidationCallback = Function(sender As HttpRequestMessage, cert As X509Certificate2, chain As X509Chain, sslPolicyErrors As System.Net.Security.SslPolicyErrors) True
+        handler.ServerCertificateCustomValidationCallback = Function(sender As HttpRequestMessage, cert As X509Certificate2, chain As X509Chain, sslPolicyErrors As System.Net.Security.SslPolicyErrors) sslPolicyErrors = System.Net.Security.SslPolicyErrors.None
+        If client IsNot Nothing Then client.Dispose()
         client = New HttpClient(handler)
 
         Dim dati_da_inviare = data & "wecfine" & vbLf
@@ -51,7 +56,7 @@ Partial Public Class MainPageClient
 
                 Return rispostaDitron
             Catch ex As Exception
-
+                Throw
             End Try
         End If
 
@@ -66,23 +71,30 @@ Partial Public Class MainPageClient
 
         Try
             funzioniPOS.PaymentPOS("00000000", "00000000", importo, testoSulloScontrino)
+
+            Await myHubPos.Invoke("riceviPagamentoPos", IDAccount, IDPos, IDUtente, funzioniPOS.payment_result, funzioniPOS.risposta_completa_pagamento)
         Catch ex As Exception
             If variabili.LogIni = True Then
                 scriviLog.ScriviLogTx("pagamentoPos - catch => " & ex.ToString)
             End If
+        Finally
+            funzioniPOS.Disconnect()
         End Try
-
-        Await myHubPos.Invoke("riceviPagamentoPos", IDAccount, IDPos, IDUtente, funzioniPOS.payment_result, funzioniPOS.risposta_completa_pagamento)
-
-        funzioniPOS.Disconnect()
 
     End Sub
 
     Public Async Sub statusPos(ByVal IDAccount As String, ByVal IDPos As String)
         funzioniPOS.Connect(variabili.ipPos, variabili.portPos)
-        funzioniPOS.StatusPOS("00000000")
-        Await myHubPos.Invoke("riceviStatoPos", IDAccount, IDPos, funzioniPOS.status_pos)
-        funzioniPOS.Disconnect()
+        Try
+            funzioniPOS.StatusPOS("00000000")
+            Await myHubPos.Invoke("riceviStatoPos", IDAccount, IDPos, funzioniPOS.status_pos)
+        Catch ex As Exception
+            If variabili.LogIni = True Then
+                scriviLog.ScriviLogTx("statusPos - catch => " & ex.ToString)
+            End If
+        Finally
+            funzioniPOS.Disconnect()
+        End Try
 
     End Sub
 

@@ -63,7 +63,7 @@ Partial Public Class MainPageClient
                 Me.Close()
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.ToString)
         End Try
 
     End Sub
@@ -317,7 +317,7 @@ Partial Public Class MainPageClient
 
         Catch Exp As Exception
             If Exp.GetType.ToString = "System.IO.DirectoryNotFoundException" Then
-                MessageBox.Show("ATTENZIONE - Directory " & pathWposStartFile & " non trovata oppure non si hanno i permessi necessari per accedervi.")
+                MessageBox.Show("ATTENZIONE - Directory " & If(pathWposStartFile = "", Path.GetDirectoryName(nomefile), pathWposStartFile) & " non trovata oppure non si hanno i permessi necessari per accedervi.")
             Else
                 MessageBox.Show(Exp.ToString)
             End If

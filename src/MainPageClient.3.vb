@@ -70,7 +70,7 @@ Partial Public Class MainPageClient
                 Try
                     printDymo(dymoSDKLabel, dymo_printer_name)
                 Catch ex As Exception
-
+                    ScriviLogTx("stampaEtichetteDymo - catch " & ex.ToString)
                 End Try
 
 
@@ -296,8 +296,9 @@ Partial Public Class MainPageClient
             ScriviLogTx("stampaLDVZebra:  " & zpl)
         End If
         If tipoComunicazioneZebra = COMUNICAZIONE_ZEBRA_USB Then
+            Dim connection As Zebra.Sdk.Comm.UsbConnection = Nothing
             Try
-                Dim connection As New Zebra.Sdk.Comm.UsbConnection(usbaddressZebra)
+                connection = New Zebra.Sdk.Comm.UsbConnection(usbaddressZebra)
                 connection.Open()
                 Dim printerObj As Zebra.Sdk.Printer.ZebraPrinter
                 ' Start with a call to the ZebraPrinterFactory to create the printer
@@ -308,10 +309,12 @@ Partial Public Class MainPageClient
                 connection = Nothing
             Catch ex As Exception
                 ScriviLogTx("stampaLDVZebra - COMUNICAZIONE_ZEBRA_USB - catch -> " & ex.ToString)
+                If connection IsNot Nothing Then connection.Close()
             End Try
         ElseIf tipoComunicazioneZebra = COMUNICAZIONE_ZEBRA_TCP Then
+            Dim connection As Zebra.Sdk.Comm.TcpConnection = Nothing
             Try
-                Dim connection As New Zebra.Sdk.Comm.TcpConnection(ipZebra, portZebra)
+                connection = New Zebra.Sdk.Comm.TcpConnection(ipZebra, portZebra)
                 connection.Open()
                 Dim printerObj As Zebra.Sdk.Printer.ZebraPrinter
                 ' Start with a call to the ZebraPrinterFactory to create the printer
@@ -322,6 +325,7 @@ Partial Public Class MainPageClient
                 connection = Nothing
             Catch ex As Exception
                 ScriviLogTx("stampaLDVZebra - COMUNICAZIONE_ZEBRA_TCP - catch -> " & ex.ToString)
+                If connection IsNot Nothing Then connection.Close()
             End Try
         End If
 
@@ -409,7 +413,7 @@ Partial Public Class MainPageClient
         Dim xmlEnvelope As String
 
         xmlEnvelope = "
-            <soapenv:Envelope xmlns:soapenv="" http://schemas.xmlsoap.org/soap/envelope/"" xmlns:web=""http://www.example.com/"">
+            <soapenv:Envelope xmlns:soapenv=""http://schemas.xmlsoap.org/soap/envelope/"" xmlns:web=""http://www.example.com/"">
                                                                                                                      <soapenv:Header/>
                                                                                                                      <soapenv:Body>
                                                                                                                          <printerCommand>
@@ -441,6 +445,7 @@ Partial Public Class MainPageClient
             ScriviLogTx("monitoraPercorso - inizio - percorso = " & percorso & " - nomefile = " & nomefile)
         End If
 
+        If watcher IsNot Nothing Then watcher.Dispose()
         watcher = New FileSystemWatcher
         watcher.Path = percorso
 
@@ -507,12 +512,19 @@ Partial Public Class MainPageClient
             ScriviLogTx("OnChangedFileOlivetti - inizio" & e.ChangeType)
         End If
 
-        Dim valore_num_scontrino As String = Sformatta(Split(Split(leggiRisultatoOlivetti(), vbCrLf)(0), ": ")(1), False, False, False)
-        TryCast(sender, FileSystemWatcher).EnableRaisingEvents = False
-        ScriviLogTx("OnChangedFileOlivetti - valore_num_scontrino=" & valore_num_scontrino)
-        ScriviLogTx("OnChangedFileOlivetti - fine")
+        ' A further change event of a result already sent finds the watcher stopped; an empty or
+        ' half-written file fails to split and the watcher waits for the next change.
+        If Not TryCast(sender, FileSystemWatcher).EnableRaisingEvents Then Exit Sub
+        Try
+            Dim valore_num_scontrino As String = Sformatta(Split(Split(leggiRisultatoOlivetti(), vbCrLf)(0), ": ")(1), False, False, False)
+            TryCast(sender, FileSystemWatcher).EnableRaisingEvents = False
+            ScriviLogTx("OnChangedFileOlivetti - valore_num_scontrino=" & valore_num_scontrino)
+            ScriviLogTx("OnChangedFileOlivetti - fine")
 
-        InviaRisultatoDortador(lastIdDocumentoOlivetti, valore_num_scontrino)
+            InviaRisultatoDortador(lastIdDocumentoOlivetti, valore_num_scontrino)
+        Catch ex As Exception
+            ScriviLogTx("OnChangedFileOlivetti - catch " & ex.ToString)
+        End Try
 
     End Sub
 
@@ -547,6 +559,7 @@ Partial Public Class MainPageClient
                 If LogIni Then    ' Se attivo scrive le impostazioni nel Log
                     ScriviLogTx("OnCreatedFileDitron - WriteToFile completato - file generato in questo path => " & path_percorso_file_esito_ditron)
                 End If
+                If watcher_ultimoscontrino IsNot Nothing Then watcher_ultimoscontrino.Dispose()
                 watcher_ultimoscontrino = New FileSystemWatcher
                 watcher_ultimoscontrino.Path = ditronPath
                 watcher_ultimoscontrino.NotifyFilter = NotifyFilters.LastWrite

@@ -6,37 +6,44 @@ Partial Public Class MainPageClient
     Inherits System.Windows.Forms.Form
 
     Private Sub OnChangedFileRCH(sender As Object, e As IO.FileSystemEventArgs)
+        ' A further change event of a result already sent finds the watcher stopped.
+        If Not TryCast(sender, IO.FileSystemWatcher).EnableRaisingEvents Then Exit Sub
         If LogIni = True Then
             ScriviLogTx("OnChangedFileRCH - inizio")
         End If
         Dim risultato As String = leggiRisultatoRCH()
-        TryCast(sender, IO.FileSystemWatcher).EnableRaisingEvents = False
-        Dim arr() As String = Split(risultato, "=")
-        Dim valore_num_scontrino As String = arr(1)
-        If LogIni = True Then
-            ScriviLogTx("arr(1)= " & arr(1))
-        End If
-
-        ' This keeps the first four characters between the first and second "=". For example,
-        ' "X=0123;Y" gives "0123".
-        Dim num_scontrino As String = valore_num_scontrino.Substring(0, 4) 'il numero scontrino è solitamente di 4 digit
-        ScriviLogTx("OnChangedFileRCH - num_scontrino= " & num_scontrino)
-        ScriviLogTx("OnChangedFileRCH - fine")
-        'ricerca se contiene ZREP=
-        If risultato.Contains("ZREP") = True Then
-            Dim arr_znum() As String = Split(arr(2), ";")
+        Try
+            Dim arr() As String = Split(risultato, "=")
+            Dim valore_num_scontrino As String = arr(1)
             If LogIni = True Then
-                ScriviLogTx("arr_znum(0)= " & arr_znum(0))
+                ScriviLogTx("arr(1)= " & arr(1))
             End If
-            ' The result has the form "<value from getStrLungaNDaString>-<receipt number>".
-            Dim num_scontrino_completo As String = getStrLungaNDaString(arr_znum(0), 4, CStr(0), False) & "-" & num_scontrino
-            ScriviLogTx("OnChangedFileRCH - num_scontrino_completo= " & num_scontrino_completo)
 
-            inviaRisultatoDortador(lastIdDocumentoRCH, num_scontrino_completo)
-            ' Exit Sub makes sure only one result is sent per file change.
-            Exit Sub
-        End If
-        inviaRisultatoDortador(lastIdDocumentoRCH, num_scontrino)
+            ' This keeps the first four characters between the first and second "=". For example,
+            ' "X=0123;Y" gives "0123". An empty or half-written file fails here and the watcher
+            ' waits for the next change.
+            Dim num_scontrino As String = valore_num_scontrino.Substring(0, 4) 'il numero scontrino è solitamente di 4 digit
+            TryCast(sender, IO.FileSystemWatcher).EnableRaisingEvents = False
+            ScriviLogTx("OnChangedFileRCH - num_scontrino= " & num_scontrino)
+            ScriviLogTx("OnChangedFileRCH - fine")
+            'ricerca se contiene ZREP=
+            If risultato.Contains("ZREP") = True Then
+                Dim arr_znum() As String = Split(arr(2), ";")
+                If LogIni = True Then
+                    ScriviLogTx("arr_znum(0)= " & arr_znum(0))
+                End If
+                ' The result has the form "<value from getStrLungaNDaString>-<receipt number>".
+                Dim num_scontrino_completo As String = getStrLungaNDaString(arr_znum(0), 4, CStr(0), False) & "-" & num_scontrino
+                ScriviLogTx("OnChangedFileRCH - num_scontrino_completo= " & num_scontrino_completo)
+
+                inviaRisultatoDortador(lastIdDocumentoRCH, num_scontrino_completo)
+                ' Exit Sub makes sure only one result is sent per file change.
+                Exit Sub
+            End If
+            inviaRisultatoDortador(lastIdDocumentoRCH, num_scontrino)
+        Catch ex As Exception
+            ScriviLogTx("OnChangedFileRCH - catch " & ex.ToString)
+        End Try
     End Sub
     Private Sub OnChangedFileWpos(sender As Object, e As IO.FileSystemEventArgs)
         If LogIni = True Then

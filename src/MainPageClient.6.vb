@@ -36,11 +36,15 @@ Partial Public Class MainPageClient
             destinatario = ord.strContatto.Split(New String() {"<br />"}, StringSplitOptions.RemoveEmptyEntries)
             ' Drops lines that held only an empty bold tag, so they don't print as blank lines.
             Me.destinatario = destinatario.Where(Function(o) o <> "<b></b>").ToArray
+        Else
+            destinatario = {}
         End If
 
         If ord.destinazione IsNot Nothing Then
             destinazione = ord.destinazione.Split(New String() {"<br />"}, StringSplitOptions.RemoveEmptyEntries)
             Me.destinazione = destinazione.Where(Function(o) o <> "<b></b>").ToArray
+        Else
+            destinazione = {}
         End If
 
         Dim i As Integer = 0
@@ -300,9 +304,9 @@ Partial Public Class MainPageClient
             If pag.strModalita.Length > 14 Then
                 Dim pag_short = pag.strModalita.Substring(0, 14)
                 ' Fills the row to 48 columns. Example: "Acconto"(7) + " pagato"(7) +
-                ' "Contanti"(8) + 6 spaces + "150.00"(6) leaves 14 spaces. A negative count
-                ' throws.
-                spacesModalita = New String(" "c, (48 - lenIvato - spacesIvato.Length - pag_short.Length - pagatoOnonpagato.Length - lenDescrizione))
+                ' "Contanti"(8) + 6 spaces + "150.00"(6) leaves 14 spaces. A row too long for that
+                ' keeps one space.
+                spacesModalita = New String(" "c, Math.Max(1, 48 - lenIvato - spacesIvato.Length - pag_short.Length - pagatoOnonpagato.Length - lenDescrizione))
                 dettaglioPagamento = pag.descrizioneScadenza & pagatoOnonpagato & spacesModalita & pag_short & spacesIvato & String.Format("{0:0.00}", pag.ivato)
                 Dim dettaglioPagamento_to_byte As Byte() = System.Text.Encoding.GetEncoding("IBM00858").GetBytes(dettaglioPagamento)
 
@@ -313,7 +317,7 @@ Partial Public Class MainPageClient
                     e.PrintLine("")
                 )
             Else
-                spacesModalita = New String(" "c, (48 - lenIvato - spacesIvato.Length - lenScadenza - pagatoOnonpagato.Length - lenDescrizione))
+                spacesModalita = New String(" "c, Math.Max(1, 48 - lenIvato - spacesIvato.Length - lenScadenza - pagatoOnonpagato.Length - lenDescrizione))
                 dettaglioPagamento = pag.descrizioneScadenza & pagatoOnonpagato & spacesModalita & pag.strModalita & spacesIvato & String.Format("{0:0.00}", pag.ivato)
                 Dim dettaglioPagamento_to_byte As Byte() = System.Text.Encoding.GetEncoding("IBM00858").GetBytes(dettaglioPagamento)
 
@@ -404,11 +408,15 @@ Partial Public Class MainPageClient
         If pck.strContatto IsNot Nothing Then
             destinatario = pck.strContatto.Split(New String() {"<br />"}, StringSplitOptions.RemoveEmptyEntries)
             Me.destinatario = destinatario.Where(Function(o) o <> "<b></b>").ToArray
+        Else
+            destinatario = {}
         End If
 
         If pck.destinazione IsNot Nothing Then
             destinazione = pck.destinazione.Split(New String() {"<br />"}, StringSplitOptions.RemoveEmptyEntries)
             Me.destinazione = destinazione.Where(Function(o) o <> "<b></b>").ToArray
+        Else
+            destinazione = {}
         End If
 
         'aggiungi ragione sociale azienda+sede del mittente

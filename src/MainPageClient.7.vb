@@ -113,6 +113,7 @@ Partial Public Class MainPageClient
         Catch ex As Exception
             ' Nothing was sent, and the next receipt starts empty all the same.
             dati_card_final = Nothing
+            scriviLog.ScriviLogTx("PrintMyGiftCard - catch " & ex.ToString)
         End Try
     End Sub
 

@@ -199,6 +199,7 @@ Partial Public Class MainPageClient
             Await myHubTermica.Invoke("refreshTermica", variabili.key_termica, variabili.idAccessoTermica)
 
         Catch ex As Exception
+            connectionTermica.Stop()
             connettiTermica()
         End Try
     End Sub
@@ -229,6 +230,7 @@ Partial Public Class MainPageClient
             Await myHubCassa.Invoke("refreshCassa", variabili.key_cassa, variabili.IDAccesso)
 
         Catch ex As Exception
+            connectionCassa.Stop()
             connettiCassa()
         End Try
 

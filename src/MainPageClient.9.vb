@@ -41,7 +41,8 @@ Partial Public Class MainPageClient
             Await myHubDymo.Invoke("refreshDymo", variabili.key_dymo, variabili.idAccessoDymo)
 
         Catch ex As Exception
-            ' Any failed refresh rebuilds the whole connection and logs in again.
+            ' Any failed refresh stops the connection, then rebuilds it and logs in again.
+            connectionDymo.Stop()
             connettiDymo()
         End Try
     End Sub
@@ -71,6 +72,7 @@ Partial Public Class MainPageClient
         Try
             Await myHubPos.Invoke("refreshPos", variabili.key_pos, variabili.idAccessoPos)
         Catch ex As Exception
+            connectionPos.Stop()
             connettiPos()
         End Try
     End Sub
@@ -98,6 +100,7 @@ Partial Public Class MainPageClient
             Await myHubZebra.Invoke("refreshZebra", variabili.key_zebra, variabili.idAccessoZebra)
 
         Catch ex As Exception
+            connectionZebra.Stop()
             connettiZebra()
         End Try
     End Sub
@@ -108,14 +111,22 @@ Partial Public Class MainPageClient
         ' requestSoapEpson returns.
         requestSoapEpson(xmlRichiesta, variabili.protocolloEpson)
 
-        Await myHubCassa.Invoke("salvarisultatoScontrinoEpson", variabili.key_cassa, idDocumento, responseEpson)
+        Try
+            Await myHubCassa.Invoke("salvarisultatoScontrinoEpson", variabili.key_cassa, idDocumento, responseEpson)
+        Catch ex As Exception
+            scriviLog.ScriviLogTx("stampaScontrinoEpson - catch " & ex.ToString)
+        End Try
 
     End Sub
 
     Async Sub richiestaAnnulloScontrino(ByVal xmlRichiesta As String, ByVal idDocumento As Integer)
         requestSoapEpson(xmlRichiesta, variabili.protocolloEpson)
         ' Same order as the receipt: printer first, then report the answer to the server.
-        Await myHubCassa.Invoke("salvaRisultatoAnnullo", variabili.key_cassa, idDocumento, responseEpson)
+        Try
+            Await myHubCassa.Invoke("salvaRisultatoAnnullo", variabili.key_cassa, idDocumento, responseEpson)
+        Catch ex As Exception
+            scriviLog.ScriviLogTx("richiestaAnnulloScontrino - catch " & ex.ToString)
+        End Try
 
     End Sub
 #End Region

@@ -101,7 +101,7 @@ Public Module funzioni
         End If
         wposKey = FileIniUtils.IniRead(percorsoFileIni, "WPOS", "chiaveWpos", "", False)
         wposCom = FileIniUtils.IniRead(percorsoFileIni, "WPOS", "com", "", False)
-        wposPathRis = Sformatta(FileIniUtils.IniRead(percorsoFileIni, "WPOS", "path", "", False))
+        wposPathRis = Sformatta(FileIniUtils.IniRead(percorsoFileIni, "WPOS", "pathRis", "", False))
         If wposPathRis = "" Then
             wposPathRis = Application.StartupPath
         End If
@@ -804,23 +804,24 @@ Public Module funzioni
         Dim request As System.Net.FtpWebRequest = DirectCast(System.Net.WebRequest.Create(pathFTPCompleto), System.Net.FtpWebRequest)
         request.Method = System.Net.WebRequestMethods.Ftp.UploadFile
         request.Credentials = New System.Net.NetworkCredential(username, pass)
-        Dim sourceStream As FileStream = File.OpenRead(pathFTPLocale)
-        Dim buff(CInt(sourceStream.Length)) As Byte
-        Dim _
-            sourceLength As Integer = sourceStream.Read(buff, 0,
-                                                        buff.Length)
-        sourceStream.Close()
+        Dim buff() As Byte
+        Dim sourceLength As Integer
+        Using sourceStream As FileStream = File.OpenRead(pathFTPLocale)
+            ReDim buff(CInt(sourceStream.Length))
+            sourceLength = sourceStream.Read(buff, 0,
+                                             buff.Length)
+        End Using
 
-        Dim ftpStream As System.IO.Stream = request.GetRequestStream()
-        ftpStream.Write(buff, 0, sourceLength)
-        ftpStream.Close()
+        Using ftpStream As System.IO.Stream = request.GetRequestStream()
+            ftpStream.Write(buff, 0, sourceLength)
+        End Using
     End Sub
 
     ''' <summary>
     ''' Both bounds are inclusive: (1, 6) returns 1 to 6.
     ''' </summary>
     Public Function dammiRand(min As Integer, max As Integer) As Integer
-        Dim rnd As New Random
+        Static rnd As New Random
         dammiRand = rnd.Next(min, max + 1)
     End Function
 
@@ -890,7 +891,7 @@ Public Module funzioni
         If secondiR.Length < 2 Then
             secondiR = "0" & secondiR
         End If
-        Return "CONVERT(DATETIME, '" & annoR & "-" & giornoR & "-" & meseR & " " & oreR & ":" & minutiR & ":" & secondiR & "', 102)"
+        Return "CONVERT(DATETIME, '" & annoR & "-" & meseR & "-" & giornoR & " " & oreR & ":" & minutiR & ":" & secondiR & "', 102)"
     End Function
 
     ''' <summary>
@@ -1039,7 +1040,7 @@ Public Module funzioni
     ''' years.
     ''' </summary>
     Public Function controllaData(ByVal giorno As Integer, ByVal mese As Integer, ByVal anno As Integer) As Boolean
-        If giorno = -1 Or mese = -1 Or anno = -1 Then Return False
+        If giorno < 1 Or giorno > 31 Or mese < 1 Or mese > 12 Or anno = -1 Then Return False
         If mese = 2 Then
             If giorno > 29 Then
                 Return False
@@ -1387,14 +1388,15 @@ Public Module funzioni
     ''' False, and so does any exception, which is logged first.
     ''' </summary>
     Public Function IsHostAvailable(ByVal host As Object, ByVal timeout As Object)
-        Dim r As New Net.NetworkInformation.Ping
-        Try
-            If CType(r.Send(host, timeout), Net.NetworkInformation.PingReply).Status = Net.NetworkInformation.IPStatus.Success Then
-                Return True
-            End If
-        Catch ex As Exception
-            scriviLog.ScriviLogTx("IsHostAvailable - catch ex => " & ex.ToString)
-        End Try
+        Using r As New Net.NetworkInformation.Ping
+            Try
+                If CType(r.Send(host, timeout), Net.NetworkInformation.PingReply).Status = Net.NetworkInformation.IPStatus.Success Then
+                    Return True
+                End If
+            Catch ex As Exception
+                scriviLog.ScriviLogTx("IsHostAvailable - catch ex => " & ex.ToString)
+            End Try
+        End Using
         Return False
     End Function
 

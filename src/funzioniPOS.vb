@@ -505,6 +505,8 @@ Public Class funzioniPOS
 
             If textPrinted.Length > fixed_length Then
                 cash_register_description = textPrinted.Substring(0, fixed_length)
+            Else
+                cash_register_description = getStrLungaNDaString(textPrinted, fixed_length)
             End If
 
             ' Body layout: 8-character terminal ID, "0P", 8-character ECR ID, operation code,
@@ -512,17 +514,19 @@ Public Class funzioniPOS
             Dim message As String = terminalID & "0P" & ecrID & operation_code & "000" & messageType & amount & cash_register_description & "00000000"
             ' The frame is STX, body, ETX, LRC, with the LRC taken over STX through ETX inclusive.
             LRC = Calculatelrc(stx & message & etx)
-            Dim paymentMessage As String = String.Format(stx & message & etx & LRC)
+            Dim paymentMessage As String = stx & message & etx & LRC
 
             If variabili.LogIni Then
                 scriviLog.ScriviLogTx(" FunzioniPos - PaymentPOS - requeststring =>  " & paymentMessage)
             End If
 
             Dim messageBytes() As Byte = ASCII.GetBytes(paymentMessage)
-            ' A failed write is ignored and the reply is still awaited.
+            ' A failed write is logged and no reply is awaited.
             Try
                 stream.Write(messageBytes, 0, messageBytes.Length)
             Catch ex As Exception
+                If variabili.LogIni Then scriviLog.ScriviLogTx(" FunzioniPos - PaymentPOS - write:  " & ex.ToString)
+                Return
             End Try
             ' Set before ListenResponse, which dispatches on it.
             operation_type = "payment"
@@ -541,12 +545,13 @@ Public Class funzioniPOS
             ' The status request carries only the terminal ID and "0s", with no ECR ID.
             Dim message As String = terminalID & "0" & operation_code
             LRC = Calculatelrc(stx & message & etx)
-            Dim statusMessage As String = String.Format(stx & message & etx & LRC)
+            Dim statusMessage As String = stx & message & etx & LRC
             Dim messageBytes() As Byte = ASCII.GetBytes(statusMessage)
             Try
                 stream.Write(messageBytes, 0, messageBytes.Length)
             Catch ex As Exception
-
+                If variabili.LogIni Then scriviLog.ScriviLogTx(" FunzioniPos - write:  " & ex.ToString)
+                Return
             End Try
             operation_type = "status"
             ListenResponse()
@@ -560,12 +565,13 @@ Public Class funzioniPOS
             ' Same layout as the totals request, differing only in the letter C.
             Dim message As String = terminalID & "0C" & ecrID & operation_code & "0000000"
             LRC = Calculatelrc(stx & message & etx)
-            Dim closureMessage As String = String.Format(stx & message & etx & LRC)
+            Dim closureMessage As String = stx & message & etx & LRC
             Dim messageBytes() As Byte = ASCII.GetBytes(closureMessage)
             Try
                 stream.Write(messageBytes, 0, messageBytes.Length)
             Catch ex As Exception
-
+                If variabili.LogIni Then scriviLog.ScriviLogTx(" FunzioniPos - write:  " & ex.ToString)
+                Return
             End Try
             operation_type = "closure"
             ListenResponse()
@@ -579,12 +585,13 @@ Public Class funzioniPOS
             Dim operation_code As String = "0"
             Dim message As String = terminalID & "0T" & ecrID & operation_code & "0000000"
             LRC = Calculatelrc(stx & message & etx)
-            Dim closureMessage As String = String.Format(stx & message & etx & LRC)
+            Dim closureMessage As String = stx & message & etx & LRC
             Dim messageBytes() As Byte = ASCII.GetBytes(closureMessage)
             Try
                 stream.Write(messageBytes, 0, messageBytes.Length)
             Catch ex As Exception
-
+                If variabili.LogIni Then scriviLog.ScriviLogTx(" FunzioniPos - write:  " & ex.ToString)
+                Return
             End Try
             operation_type = "totals"
             ListenResponse()

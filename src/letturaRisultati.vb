@@ -99,7 +99,7 @@ Public Class letturaRisultati
             While (letto = False)
                 Try
 
-                    Dim fs As New FileStream(path + filename, FileMode.Open, FileAccess.Read)
+                    Dim fs As New FileStream(FileIO.FileSystem.CombinePath(path, filename), FileMode.Open, FileAccess.Read)
                     Dim dataIn As New StreamReader(fs)
                     ris = dataIn.ReadToEnd()
                     dataIn.Dispose()

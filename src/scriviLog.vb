@@ -17,19 +17,19 @@ Module scriviLog
             Dim filestream As String = variabili.percTmp & "\LOG" & nomeFileLog & ".txt"
 
             ' True opens the file in append mode, so all calls on the same day share one file.
-            Dim swFrom = New System.IO.StreamWriter(filestream, True, System.Text.Encoding.UTF8)
+            Using swFrom = New System.IO.StreamWriter(filestream, True, System.Text.Encoding.UTF8)
 
-            Dim d1 = DateAndTime.Now
+                Dim d1 = DateAndTime.Now
 
-            Dim milisec = CStr(d1.Millisecond)
+                Dim milisec = CStr(d1.Millisecond)
 
-            ' Pads milliseconds to three digits, e.g. 7 becomes "007" and 45 becomes "045".
-            If milisec.Length = 1 Then milisec = "0" & milisec
-            If milisec.Length = 2 Then milisec = "0" & milisec
+                ' Pads milliseconds to three digits, e.g. 7 becomes "007" and 45 becomes "045".
+                If milisec.Length = 1 Then milisec = "0" & milisec
+                If milisec.Length = 2 Then milisec = "0" & milisec
 
-            swFrom.Write(FormatDateTime(d1, DateFormat.LongTime) & "." & milisec & " -> " & vbTab)
-            swFrom.WriteLine(note)
-            swFrom.Close()
+                swFrom.Write(FormatDateTime(d1, DateFormat.LongTime) & "." & milisec & " -> " & vbTab)
+                swFrom.WriteLine(note)
+            End Using
 
             Return filestream
 
@@ -52,15 +52,15 @@ Module scriviLog
         Dim nomeFileLog As String = CStr(DateAndTime.Year(DateAndTime.Now)) & meseLog & giornoLog
 
         Dim filestream As String = variabili.percTmp & "\LOGERRORE" & nomeFileLog & ".txt"
-        Dim swFrom = New System.IO.StreamWriter(filestream, True, System.Text.Encoding.UTF8)
+        Using swFrom = New System.IO.StreamWriter(filestream, True, System.Text.Encoding.UTF8)
 
-        Dim d1 = DateAndTime.Now
-        Dim milisec = CStr(d1.Millisecond)
-        If milisec.Length = 1 Then milisec = "0" & milisec
-        If milisec.Length = 2 Then milisec = "0" & milisec
-        swFrom.Write(FormatDateTime(d1, DateFormat.LongTime) & "." & milisec & " -> " & vbTab)
-        swFrom.WriteLine(note)
-        swFrom.Close()
+            Dim d1 = DateAndTime.Now
+            Dim milisec = CStr(d1.Millisecond)
+            If milisec.Length = 1 Then milisec = "0" & milisec
+            If milisec.Length = 2 Then milisec = "0" & milisec
+            swFrom.Write(FormatDateTime(d1, DateFormat.LongTime) & "." & milisec & " -> " & vbTab)
+            swFrom.WriteLine(note)
+        End Using
         Return filestream
 
     End Function
