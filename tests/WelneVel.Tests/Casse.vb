@@ -75,6 +75,32 @@ Public Class Casse
     End Sub
 
     <Test>
+    Public Sub DitronResultFolderWithoutTrailingSeparatorIsRead()
+        Configura("K-DITRON", GetType(ImpostazioniDitron), New Dictionary(Of String, String) From {
+                  {"labPercorso", NuovaCartella("ditron-2")}, {"txtNomeFile", "scontrino.txt"}, {"labPercorsoRis", NuovaCartella("ditron-2-ris").TrimEnd("/"c)}, {"txtNomeFileRis", "esito.txt"}})
+        Hub.Invia("printScontrino", "K-DITRON", "VEND REP=1, PREZZO=1.00, DES='X'" & vbLf & "CHIUS T=1" & vbLf, 2201)
+        Assert.That(Risultato(2201), Iz.EqualTo("0012-0001"))
+    End Sub
+
+    <TestCase("K-CASSA", GetType(ImpostazioniOlivetti), 5101, "esito.txt", "NUMERO SCONTRINO: 0042" & vbCrLf, "0042")>
+    <TestCase("K-RCH", GetType(ImpostazioniRCH), 5102, "scontrino.OK", "NUM=0042;ZREP=12;", "0012-0042")>
+    Public Sub HalfWrittenResultFileIsReportedOnceComplete(chiave As String, dialogo As Type, id As Integer, nomeFileRis As String, esito As String, numero As String)
+        Dim cartella As String = NuovaCartella(dialogo.Name & "-meta"), esiti As String = NuovaCartella(dialogo.Name & "-meta-ris")
+        Dim campi As New Dictionary(Of String, String) From {{"labPercorso", cartella}, {"txtNomeFile", "scontrino.txt"}, {"labPercorsoRis", esiti}}
+        If dialogo Is GetType(ImpostazioniOlivetti) Then campi.Add("txtNomeFileRis", nomeFileRis)
+        Configura(chiave, dialogo, campi)
+        _driver.Stop() ' the test writes the result file itself, once the driver's last round is over
+        Threading.Thread.Sleep(1000)
+        Hub.Invia("printScontrino", chiave, "VEND 1" & vbLf & "CHIUS" & vbLf, id)
+        Attendi(Function() File.Exists(cartella & "scontrino.txt"), "the receipt file")
+        File.WriteAllText(esiti & nomeFileRis, esito.Substring(0, 4))
+        Threading.Thread.Sleep(1500)
+        File.Delete(esiti & nomeFileRis) ' then written anew in one write, as the drivers do
+        File.WriteAllText(esiti & nomeFileRis, esito)
+        Assert.That(Risultato(id), Iz.EqualTo(numero))
+    End Sub
+
+    <Test>
     Public Sub DitronReceiptWithoutDocumentIsPrintedAndNotReported()
         Configura("K-DITRON", GetType(ImpostazioniDitron), New Dictionary(Of String, String) From {
                   {"labPercorso", NuovaCartella("ditron-1")}, {"txtNomeFile", "scontrino"}, {"labPercorsoRis", NuovaCartella("ditron-1-ris")}, {"txtNomeFileRis", "esito.txt"}})

@@ -42,10 +42,10 @@ Public Class Pos
 
     <Test>
     Public Sub PaymentSendsTheAmountAndReportsThisPaymentsResult()
-        Hub.Invia("pagamentoPos", "K-POS", "ACC1", "POS1", "U1", 12.5, "Vendita")
+        Hub.Invia("pagamentoPos", "K-POS", "ACC1", "POS1", "U1", 12.5, "Vendita {1}")
         Attendi(Function() Hub.Chiamate("riceviPagamentoPos").Count = 1, "riceviPagamentoPos")
         Dim r = Hub.Chiamate("riceviPagamentoPos").Last()
-        Assert.That(_terminale.Richieste.Last().Substring(1), Does.StartWith("000000000P000000000000000001250"))
+        Assert.That(_terminale.Richieste.Last().Substring(1), Does.StartWith("000000000P000000000000000001250" & "Vendita {1}".PadRight(168) & "00000000" & ChrW(3)))
         Assert.That(r(0).ToString() & r(1).ToString() & r(2).ToString(), Iz.EqualTo("ACC1POS1U1"))
         Assert.That(r(3).ToString(), Iz.EqualTo("Transazione approvata"))
         Dim risposta = Newtonsoft.Json.Linq.JObject.Parse(r(4).ToString())
@@ -103,6 +103,16 @@ Public Class Pos
         r = Hub.Chiamate("riceviPagamentoPos").Last()
         Assert.That(r(3).ToString(), Iz.EqualTo("Transazione approvata"))
         Assert.That(Newtonsoft.Json.Linq.JObject.Parse(r(4).ToString())("stanNumber").ToString(), Iz.EqualTo("000002"))
+    End Sub
+
+    <Test>
+    Public Sub PaymentAndStatusCloseTheTerminalConnectionWhenTheHubIsDown()
+        Finestra.connectionPos.Stop()
+        Ui(Sub() Finestra.pagamentoPos("ACC1", "POS1", "U1", 5, "Vendita"))
+        Attendi(Function() _terminale.Richieste.Count = 1 AndAlso funzioniPOS.client Is Nothing, "the payment's connection to close")
+        Ui(Sub() Finestra.statusPos("ACC1", "POS1"))
+        Attendi(Function() _terminale.Richieste.Count = 2 AndAlso funzioniPOS.client Is Nothing, "the status's connection to close")
+        Assert.That(Terminato.WaitOne(0), Iz.False, "the program ended")
     End Sub
 
     <Test>

@@ -76,10 +76,12 @@ Public Class Termica
         StringAssert.Contains("Mario Bianchi", testo)
         StringAssert.Contains("CODICE  QT  DESCRIZIONE               PREZZO IVA", testo)
         StringAssert.Contains("A1  2x  Maglia blu" & vbLf & "15.25 22%", testo)
+        StringAssert.Contains("C3  2x  Sciarpa" & vbLf & "9.00 22%" & vbLf & "Sconto" & vbLf & "-1.00 22%", testo)
         StringAssert.Contains("E0  1x  Libro" & vbLf & "8.00 N2", testo)
         StringAssert.Contains("TOTALE COMPLESSIVO                         38.50", testo)
         StringAssert.Contains("Bonifico                                   38.50", testo)
         StringAssert.Contains("MOD.PAGAMENTO     SCADENZA     PAGATO    IMPORTO", testo)
+        Assert.That(Text.RegularExpressions.Regex.Matches(testo, "SI +20\.00").Count, Iz.EqualTo(1), "an installment without a payment mode prints no line")
         StringAssert.Contains("Residuo da concordare                      18.50", testo)
         StringAssert.Contains("Banca Uno  IT60X0542811101000000123456", testo)
         StringAssert.Contains("N2: Esente art. 74", testo)
@@ -120,18 +122,31 @@ Public Class Termica
     End Sub
 
     <Test>
-    Public Sub SaleAfterAnOrderPrintsOnlyItsOwnPayments()
+    Public Sub EachPrintoutHasOnlyItsOwnRecipientAndPayments()
         Hub.Invia("stampaOrdineTermica", "K-TERMICA", File.ReadAllText("ordine.json"))
-        Stampato("Acconto pagato", "[CUT]")
+        Stampato("Acconto pagato", "Mario Bianchi", "[CUT]")
         File.Delete(_file & ".txt")
         Hub.Invia("stampaDocumentoTermica", "K-TERMICA", File.ReadAllText("scontrino.json"))
-        StringAssert.DoesNotContain("Acconto", Stampato("Vendita al banco n. 0005", "[CUT]"))
+        Dim testo As String = Stampato("Vendita al banco n. 0005", "[CUT]")
+        StringAssert.DoesNotContain("Acconto", testo)
+        StringAssert.DoesNotContain("Mario Bianchi", testo)
+
+        File.Delete(_file & ".txt")
+        Hub.Invia("stampaDocumentoTermica", "K-TERMICA", File.ReadAllText("fattura.json"))
+        Stampato("Mario Bianchi", "Magazzino Nord", "[CUT]")
+        File.Delete(_file & ".txt")
+        ' An order without contact, whose payment row is longer than the 48 columns.
+        Hub.Invia("stampaOrdineTermica", "K-TERMICA", File.ReadAllText("ordine.json").Replace("""strContatto"":""Mario Bianchi"",", "").Replace("""Acconto""", """Saldo alla consegna della merce"""))
+        testo = Stampato("Saldo alla consegna della merce  Contanti", "[CUT]")
+        StringAssert.DoesNotContain("Mario Bianchi", testo)
+        StringAssert.DoesNotContain("Magazzino Nord", testo)
     End Sub
 
     <Test>
     Public Sub GoodGiftCardAfterABadOnePrintsOnlyItsOwnText()
+        Dim log As String = Path.Combine(variabili.percTmp, "LOG" & Date.Now.ToString("yyyyMMdd") & ".txt")
         Hub.Invia("stampaGiftCard", "K-TERMICA", "[""CARTA ERRATA"",""FEED|due""]")
-        Threading.Thread.Sleep(1000)
+        Attendi(Function() File.Exists(log) AndAlso File.ReadAllText(log).Contains("PrintMyGiftCard - catch"), "the logged failure")
         Hub.Invia("stampaGiftCard", "K-TERMICA", File.ReadAllText("giftcard.json"))
         StringAssert.DoesNotContain("CARTA ERRATA", Stampato("GIFT CARD", "[CUT]"))
     End Sub
