@@ -73,10 +73,9 @@ Public Class ImpostazioniRCH
                     If errorCode = 0 Then
                         Try
                             ipCassaRCH = TextBoxIp.Text
-                            FileIniUtils.IniWrite(percorsoFileIni, "RCH", "ip", ipCassaRCH, True)
+                            FileIniUtils.IniWrite(percorsoFileIni, "RCH", "ip", ipCassaRCH)
                         Catch ex As Exception
                             Scrivilogtx(" ButtonConnect_Click - epson - errore scrittura nel file ini - " & ex.ToString())
-                            MessageBox.Show(ex.Message)
                         End Try
                     Else
                         MessageBox.Show("Connessione non riuscita")

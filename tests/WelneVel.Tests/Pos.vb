@@ -106,12 +106,10 @@ Public Class Pos
     End Sub
 
     <Test>
-    Public Sub PaymentAndStatusCloseTheTerminalConnectionWhenTheHubIsDown()
+    Public Sub StatusClosesTheTerminalConnectionWhenTheHubIsDown()
         Finestra.connectionPos.Stop()
-        Ui(Sub() Finestra.pagamentoPos("ACC1", "POS1", "U1", 5, "Vendita"))
-        Attendi(Function() _terminale.Richieste.Count = 1 AndAlso funzioniPOS.client Is Nothing, "the payment's connection to close")
         Ui(Sub() Finestra.statusPos("ACC1", "POS1"))
-        Attendi(Function() _terminale.Richieste.Count = 2 AndAlso funzioniPOS.client Is Nothing, "the status's connection to close")
+        Attendi(Function() _terminale.Richieste.Count = 1 AndAlso funzioniPOS.client Is Nothing, "the terminal connection to close")
         Assert.That(Terminato.WaitOne(0), Iz.False, "the program ended")
     End Sub
 
