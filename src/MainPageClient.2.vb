@@ -351,7 +351,7 @@ Partial Public Class MainPageClient
         Dim httpWReq As HttpWebRequest = CType(WebRequest.Create(protocollo & "://" & ipCassaEpson & "/cgi-bin/fpmate.cgi"), HttpWebRequest)
         httpWReq.Method = "POST"
         httpWReq.ContentType = "text/xml; charset=utf-8"
-        httpWReq.ServerCertificateValidationCallback = (Function(sender, certificate, chain, sslPolicyErrors) True)
+        httpWReq.ServerCertificateValidationCallback = (Function(sender, certificate, chain, sslPolicyErrors) sslPolicyErrors = System.Net.Security.SslPolicyErrors.None)
         Dim soapEnvelopeString As String = "
             <soapenv:Envelope xmlns:soapenv=""http://schemas.xmlsoap.org/soap/envelope/"" xmlns:web=""http://www.example.com/"">
                <soapenv:Header/>

@@ -424,7 +424,7 @@ Partial Public Class MainPageClient
         Dim request As HttpWebRequest = CType(WebRequest.Create(ProtocolloTexto & "://" & ipEpson & "/cgi-bin/fpmate.cgi"), HttpWebRequest)
         request.Method = "POST"        ' The Method of the request
         request.ContentType = "text/xml; charset=utf-8"
-        request.ServerCertificateValidationCallback = Function(sender, certificate, chain, sslPolicyErrors) True
+        request.ServerCertificateValidationCallback = Function(sender, certificate, chain, sslPolicyErrors) sslPolicyErrors = System.Net.Security.SslPolicyErrors.None
         ' Write the request body
         Using requestStream As Stream = request.GetRequestStream()
             Using writer As New StreamWriter(requestStream)
