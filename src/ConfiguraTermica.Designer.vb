@@ -79,7 +79,7 @@ Partial Class ConfiguraTermica
         Me.TextBoxPort.Size = New System.Drawing.Size(100, 20)
         Me.TextBoxPort.TabIndex = 7
         '
-        'ConnessioneTermica
+        'ConfiguraTermica
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
@@ -90,7 +90,7 @@ Partial Class ConfiguraTermica
         Me.Controls.Add(Me.label_stato)
         Me.Controls.Add(Me.Label2)
         Me.Controls.Add(Me.ButtonConnect)
-        Me.Name = "ConnessioneTermica"
+        Me.Name = "ConfiguraTermica"
         Me.Text = "ConnessioneTermica"
         Me.ResumeLayout(False)
         Me.PerformLayout()

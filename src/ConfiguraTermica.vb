@@ -1,6 +1,6 @@
 Public Class ConfiguraTermica
 
-    Private Sub ConnessioneTermica_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub ConfiguraTermica_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         TextBoxIp.Text = ipTermica
         TextBoxPort.Text = portTermica
     End Sub

@@ -1,6 +1,6 @@
 Public Class ImpostazioniCassa
     Public refresha_UI_cassa As Boolean
-    Private Sub Impostazioni_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub ImpostazioniCassa_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         EntryKey.Text = key_cassa
     End Sub
 
@@ -9,7 +9,7 @@ Public Class ImpostazioniCassa
         MainPageClient.TimerInterfaccia.Start()
         TimerInterfacciaCassa.Stop()
     End Sub
-    Private Sub butSaveClick(sender As Object, e As EventArgs) Handles SaveButton.Click
+    Private Sub SaveButton_Click(sender As Object, e As EventArgs) Handles SaveButton.Click
         ' Saving an unchanged key does nothing, not even a reconnect.
         If key_cassa <> EntryKey.Text Then
             Try

@@ -1,6 +1,6 @@
 Public Class ImpostazioniOlivetti
 
-    Private Sub impostazioniOlivetti_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub ImpostazioniOlivetti_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         labPercorso.Text = variabili.olivettiPath
         txtNomeFile.Text = variabili.olivettiNomeFile
 

@@ -8,7 +8,7 @@ Public Class ImpostazioniRCH
     ''' <summary>
     ''' Mode 0 is file exchange and 1 is network. Any other value leaves every control visible.
     ''' </summary>
-    Private Sub impostazionirch_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub ImpostazioniRCH_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         If tipoComunicazioneCassa = 0 Then
             labPercorso.Text = RCHPath
             txtNomeFile.Text = RCHNomeFile

@@ -1,5 +1,5 @@
 Public Class ImpostazioniWPOS
-    Private Sub impostazioniOlivetti_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub ImpostazioniWPOS_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         txtChiaveWpos.Text = variabili.wposKey
         labPercorso.Text = variabili.wposPath
 

@@ -6,7 +6,7 @@ Partial Public Class MainPageClient
     Inherits Form
 
 #Disable Warning IDE1006 ' Naming Styles
-    Private Async Sub MainPagePrinters_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Async Sub MainPageClient_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         DymoSDK.App.Init()
 
         Try

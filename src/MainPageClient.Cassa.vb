@@ -36,7 +36,7 @@ Partial Public Class MainPageClient
 
     Public WithEvents stampanteSelezionata As System.Drawing.Printing.PrintDocument
 
-    Private Sub Form_Load(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub MainPageClient_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If Not uscita Then
             riduciSystemTray("Welnevel ancora attivo", 1000)
             e.Cancel = True

@@ -247,7 +247,7 @@ Partial Public Class MainPageClient
     ''' Each device timer either refreshes the device or tries to connect it, depending on its
     ''' refresha_ flag.
     ''' </summary>
-    Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles TimerCassa.Tick
+    Private Sub TimerCassa_Tick(sender As Object, e As EventArgs) Handles TimerCassa.Tick
         If refresha_cassa = True Then
             refreshaCassa()
         Else
@@ -362,10 +362,10 @@ Partial Public Class MainPageClient
     ''' <summary>
     ''' This handles MouseClick, so a single click on the tray icon restores the window.
     ''' </summary>
-    Private Sub NotifyIcon1_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles NotifyIcon1.MouseClick
+    Private Sub NotifyIcon1_MouseClick(sender As Object, e As MouseEventArgs) Handles NotifyIcon1.MouseClick
         portaInPrimoPiano()
     End Sub
-    Private Sub ImpostazioniToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles apriToolStripMenuItem1.Click
+    Private Sub apriToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles apriToolStripMenuItem1.Click
         portaInPrimoPiano()
     End Sub
     Private Sub EsciToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles EsciToolStripMenuItem1.Click
@@ -439,7 +439,7 @@ Partial Public Class MainPageClient
         ImpostazioniTermica.Show()
     End Sub
 
-    Private Sub ConfigTermica_Click_1(sender As Object, e As EventArgs) Handles ConfigTermicaButton.Click
+    Private Sub ConfigTermica_Click(sender As Object, e As EventArgs) Handles ConfigTermicaButton.Click
         ' An empty key is reported first. A key that left tipoPrinterTermica at 0 or below is
         ' reported as wrong.
         If key_termica = "" Then

@@ -76,7 +76,7 @@ Partial Public Class MainPageClient
 
     End Sub
 
-    Private Sub printDocument1_PrintPage(sender As Object, e As System.Drawing.Printing.PrintPageEventArgs) Handles stampanteSelezionata.PrintPage
+    Private Sub stampanteSelezionata_PrintPage(sender As Object, e As System.Drawing.Printing.PrintPageEventArgs) Handles stampanteSelezionata.PrintPage
         Dim linesFilled, charsFitted As Integer
 
         ' charsFitted is the number of characters of aText that fit inside the margins of this
