@@ -25,14 +25,14 @@ Public Class ConfiguraZebra
     Private Sub ConfiguraZebra_Load(sender As Object, e As EventArgs) Handles Me.Load
 
 
-        If variabili.tipoComunicazioneZebra = 1 Then
+        If variabili.tipoComunicazioneZebra = COMUNICAZIONE_ZEBRA_TCP Then
             'Configurazione IP
             LabelUsb.Hide()
             ChooseZebraComboBox.Hide()
             TextBoxIp.Text = variabili.ipZebra
             TextBoxPort.Text = variabili.portZebra
 
-        ElseIf variabili.tipoComunicazioneZebra = 2 Then
+        ElseIf variabili.tipoComunicazioneZebra = COMUNICAZIONE_ZEBRA_USB Then
 
             'Configurazione USB
             LabelIP.Hide()
@@ -73,7 +73,7 @@ Public Class ConfiguraZebra
     Private Sub AddZebraButton_Click(sender As Object, e As EventArgs) Handles AddZebraButton.Click
 
 
-        If variabili.tipoComunicazioneZebra = 1 Then
+        If variabili.tipoComunicazioneZebra = COMUNICAZIONE_ZEBRA_TCP Then
 
             Dim bool As Boolean = False
 
@@ -128,7 +128,7 @@ Public Class ConfiguraZebra
             Me.Close()
 
 
-        ElseIf variabili.tipoComunicazioneZebra = 2 Then '2-> USB e 1-> ip
+        ElseIf variabili.tipoComunicazioneZebra = COMUNICAZIONE_ZEBRA_USB Then '2-> USB e 1-> ip
             If ChooseZebraComboBox.SelectedItem Is Nothing Then Exit Sub
             Dim usbaddressdes As String = CType(ChooseZebraComboBox.SelectedItem, ConfiguraZebra.ComboboxItem).Value.ToString()
             'scrivo se__non__ho__già la descrizione della usb

@@ -74,15 +74,15 @@ Public Class ImpostazioniCassa
                 ' Blocks the UI thread for one second.
                 Task.Delay(1000).Wait()
                 Select Case tipoCassa
-                    Case 1
+                    Case TipoCassa.OLIVETTI
                         ImpostazioniOlivetti.Show()
-                    Case 2
+                    Case TipoCassa.DITRON
                         ImpostazioniDitron.Show()
-                    Case 3
+                    Case TipoCassa.WPOS
                         ImpostazioniWPOS.Show()
-                    Case 6
+                    Case TipoCassa.RCH
                         ImpostazioniRCH.Show()
-                    Case 5
+                    Case TipoCassa.EPSON
                         ImpostazioniEpson.Show()
                     ' Unlisted codes still stop the polling below.
                     Case Else

@@ -5,14 +5,14 @@ Public Class ImpostazioniDitron
     Private Sub ImpostazioniDitron_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' Mode 0 exchanges files and mode 1 uses the network; any other value hides nothing and
         ' leaves every field empty.
-        If tipoComunicazioneCassa = 0 Then
+        If tipoComunicazioneCassa = COMUNICAZIONE_DITRON_WINECRCOM Then
             labPercorso.Text = ditronPath
             txtNomeFile.Text = ditronNomeFile
             labPercorsoRis.Text = ditronPathRis
             txtNomeFileRis.Text = ditronNomeFileRis
             TextBoxIp.Hide()
             IpLabel.Hide()
-        ElseIf tipoComunicazioneCassa = 1 Then
+        ElseIf tipoComunicazioneCassa = COMUNICAZIONE_DITRON_API Then
             TextBoxIp.Text = ipCassaDitron
             labPercorso.Hide()
             txtNomeFile.Hide()
@@ -52,7 +52,7 @@ Public Class ImpostazioniDitron
 
     Private Async Sub btnSalva_Click(sender As Object, e As EventArgs) Handles btnSalva.Click
         Try
-            If tipoComunicazioneCassa = 0 Then
+            If tipoComunicazioneCassa = COMUNICAZIONE_DITRON_WINECRCOM Then
                 '---Prendo il nome file scontrino
                 ditronNomeFile = txtNomeFile.Text
                 IniWrite(percorsoFileIni, "Ditron", "nomefile", ditronNomeFile, False)
@@ -67,7 +67,7 @@ Public Class ImpostazioniDitron
                 '---Prendo il path e lo scrivo nel file ini
                 ditronPathRis = labPercorsoRis.Text
                 IniWrite(percorsoFileIni, "Ditron", "pathRis", ditronPathRis, False)
-            ElseIf tipoComunicazioneCassa = 1 Then
+            ElseIf tipoComunicazioneCassa = COMUNICAZIONE_DITRON_API Then
                 TryConnectionLabel.Text = "Tentativo di connessione in corso.."
                 TryConnectionLabel.ForeColor = Color.Black
                 Task.Delay(1000).Wait()

@@ -9,13 +9,13 @@ Public Class ImpostazioniRCH
     ''' Mode 0 is file exchange and 1 is network. Any other value leaves every control visible.
     ''' </summary>
     Private Sub ImpostazioniRCH_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        If tipoComunicazioneCassa = 0 Then
+        If tipoComunicazioneCassa = COMUNICAZIONE_RCH_MULTIDRIVER_SERVER Then
             labPercorso.Text = RCHPath
             txtNomeFile.Text = RCHNomeFile
             labPercorsoRis.Text = RCHPathRis
             IpLabel.Visible = False
             TextBoxIp.Visible = False
-        ElseIf tipoComunicazioneCassa = 1 Then
+        ElseIf tipoComunicazioneCassa = COMUNICAZIONE_RCH_API Then
             TextBoxIp.Text = ipCassaRCH
             labTitPercorso.Visible = False
             labNomeFileScontrino.Visible = False
@@ -29,7 +29,7 @@ Public Class ImpostazioniRCH
     End Sub
     Private Sub btnSalva_Click(sender As Object, e As EventArgs) Handles btnSalva.Click
         Try
-            If tipoComunicazioneCassa = 0 Then
+            If tipoComunicazioneCassa = COMUNICAZIONE_RCH_MULTIDRIVER_SERVER Then
 
                 RCHNomeFile = txtNomeFile.Text
                 FileIniUtils.IniWrite(percorsoFileIni, "RCH", "nomefile", RCHNomeFile)
@@ -42,7 +42,7 @@ Public Class ImpostazioniRCH
                 FileIniUtils.IniWrite(percorsoFileIni, "RCH", "nomefileRis", RCHNomeFileRis)
                 RCHPathRis = labPercorsoRis.Text
                 FileIniUtils.IniWrite(percorsoFileIni, "RCH", "pathRis", RCHPathRis)
-            ElseIf tipoComunicazioneCassa = 1 Then
+            ElseIf tipoComunicazioneCassa = COMUNICAZIONE_RCH_API Then
                 TryConnectionLabel.Text = "Tentativo di connessione in corso.."
                 TryConnectionLabel.ForeColor = Color.Black
                 ' Wait blocks the UI thread for one second.

@@ -190,7 +190,7 @@ Partial Public Class MainPageClient
                     RCHNomeFileRis = Replace(nomefile, ".txt", ".OK")
                 End If
             Case TipoCassa.DITRON
-                If tipoComunicazioneCassa = 0 Then
+                If tipoComunicazioneCassa = COMUNICAZIONE_DITRON_WINECRCOM Then
                     If Not ditronNomeFile = "" Then
                         nomefile = FileIO.FileSystem.CombinePath(ditronPath, ditronNomeFile)
                     Else
@@ -221,9 +221,9 @@ Partial Public Class MainPageClient
                 Case TipoCassa.OLIVETTI, TipoCassa.WPOS
                     objWriter = New StreamWriter(nomefile, True)
                 Case TipoCassa.RCH
-                    If tipoComunicazioneCassa = 0 Then
+                    If tipoComunicazioneCassa = COMUNICAZIONE_RCH_MULTIDRIVER_SERVER Then
                         objWriter = New StreamWriter(nomefile, True)
-                    ElseIf tipoComunicazioneCassa = 1 Then
+                    ElseIf tipoComunicazioneCassa = COMUNICAZIONE_RCH_API Then
                         Dim risposta = requestSoapRCH(ipCassaRCH, strScontrino)
                         If idDocumento >= 0 Then
                             Dim numerodocumento = FormattaNumeroScontrinoRCH(risposta)
@@ -231,9 +231,9 @@ Partial Public Class MainPageClient
                         End If
                     End If
                 Case TipoCassa.DITRON
-                    If tipoComunicazioneCassa = 0 Then
+                    If tipoComunicazioneCassa = COMUNICAZIONE_DITRON_WINECRCOM Then
                         objWriter = New StreamWriter(nomefile, True)
-                    ElseIf tipoComunicazioneCassa = 1 Then
+                    ElseIf tipoComunicazioneCassa = COMUNICAZIONE_DITRON_API Then
                         If LogIni Then ScriviLogTx("MainPageClient.vb - printScontrino - COMUNICAZIONE_DITRON_API")
                         Dim XmlText As String = "INFO CODICE=10" & vbLf
 
@@ -268,11 +268,11 @@ Partial Public Class MainPageClient
             Try
                 If Not variabili.tipoCassa = TipoCassa.EPSON Then
                     If variabili.tipoCassa = TipoCassa.DITRON Then
-                        If tipoComunicazioneCassa = 0 Then
+                        If tipoComunicazioneCassa = COMUNICAZIONE_DITRON_WINECRCOM Then
                             objWriter.WriteLine(strScontrino)
                         End If
                     ElseIf variabili.tipoCassa = TipoCassa.RCH Then
-                        If tipoComunicazioneCassa = 0 Then
+                        If tipoComunicazioneCassa = COMUNICAZIONE_RCH_MULTIDRIVER_SERVER Then
                             objWriter.WriteLine(strScontrino)
                         End If
                     Else
@@ -285,11 +285,11 @@ Partial Public Class MainPageClient
             Try
                 If Not variabili.tipoCassa = TipoCassa.EPSON Then
                     If variabili.tipoCassa = TipoCassa.DITRON Then
-                        If tipoComunicazioneCassa = 0 Then
+                        If tipoComunicazioneCassa = COMUNICAZIONE_DITRON_WINECRCOM Then
                             objWriter.Close()
                         End If
                     ElseIf variabili.tipoCassa = TipoCassa.RCH Then
-                        If tipoComunicazioneCassa = 0 Then
+                        If tipoComunicazioneCassa = COMUNICAZIONE_RCH_MULTIDRIVER_SERVER Then
                             objWriter.Close()
                         End If
                     Else
@@ -327,11 +327,11 @@ Partial Public Class MainPageClient
             Case TipoCassa.OLIVETTI
                 monitoraPercorso(olivettiPathRis, olivettiNomeFileRis, variabili.tipoCassa, idDocumento)
             Case TipoCassa.DITRON
-                If tipoComunicazioneCassa = 0 Then
+                If tipoComunicazioneCassa = COMUNICAZIONE_DITRON_WINECRCOM Then
                     monitoraPercorso(ditronPathRis, ditronNomeFileRis, variabili.tipoCassa, idDocumento)
                 End If
             Case TipoCassa.RCH
-                If tipoComunicazioneCassa = 0 Then
+                If tipoComunicazioneCassa = COMUNICAZIONE_RCH_MULTIDRIVER_SERVER Then
                     monitoraPercorso(RCHPathRis, RCHNomeFileRis, variabili.tipoCassa, idDocumento)
                 End If
             Case TipoCassa.WPOS

@@ -484,19 +484,19 @@ Partial Public Class MainPageClient
 
         Select Case tipocassa
 
-            Case 1 'Olivetti
+            Case TIPO_CASSA_OLIVETTI
                 lastIdDocumentoOlivetti = iddocumento
                 AddHandler watcher.Changed, New FileSystemEventHandler(AddressOf OnChangedFileOlivetti)
 
-            Case 2 ' Ditron
+            Case TIPO_CASSA_DITRON
                 lastIdDocumentoDitron = iddocumento
                 AddHandler watcher.Created, New FileSystemEventHandler(AddressOf OnCreatedFileDitron)
 
-            Case 6 'RCH
+            Case TIPO_CASSA_RCH
                 lastIdDocumentoRCH = iddocumento
                 AddHandler watcher.Changed, New FileSystemEventHandler(AddressOf OnChangedFileRCH)
 
-            Case 3 'WPOS
+            Case TIPO_CASSA_WPOS
                 lastIdDocumentoWPOS = iddocumento
                 AddHandler watcher.Changed, New FileSystemEventHandler(AddressOf OnChangedFileWpos)
 

@@ -416,15 +416,15 @@ Partial Public Class MainPageClient
         ' Only codes 1, 2, 3, 5 and 6 open a settings window. Any other value only shows a
         ' message.
         Select Case tipoCassa
-            Case 1
+            Case TipoCassa.OLIVETTI
                 ImpostazioniOlivetti.Show()
-            Case 3
+            Case TipoCassa.WPOS
                 ImpostazioniWPOS.Show()
-            Case 6
+            Case TipoCassa.RCH
                 ImpostazioniRCH.Show()
-            Case 2
+            Case TipoCassa.DITRON
                 ImpostazioniDitron.Show()
-            Case 5
+            Case TipoCassa.EPSON
                 ImpostazioniEpson.Show()
             Case Else
                 MessageBox.Show("cassa sconosciuta")

@@ -361,7 +361,7 @@ Partial Public Class MainPageClient
 
 
 
-        If doc.tipoDocumento = tipi_docs.fatturaAccompagnatoria OrElse doc.tipoDocumento = tipi_docs.fatturaImmediata OrElse doc.tipoDocumento = 10 OrElse doc.tipoDocumento = 16 OrElse doc.tipoDocumento = 8 Then
+        If doc.tipoDocumento = tipi_docs.fatturaAccompagnatoria OrElse doc.tipoDocumento = tipi_docs.fatturaImmediata OrElse doc.tipoDocumento = TIPO_DOCUMENTO_RESO OrElse doc.tipoDocumento = TIPO_DOCUMENTO_RESO_A_FORN OrElse doc.tipoDocumento = TIPO_DOCUMENTO_CARICO Then
 
             For Each p In Me.doc.pagamenti
                 Dim lenModalita As Integer = p.strModalita.Length
@@ -385,7 +385,7 @@ Partial Public Class MainPageClient
         End If
 
 
-        If doc.tipoDocumento = 3 OrElse doc.tipoDocumento = 2 OrElse doc.tipoDocumento = 1 OrElse doc.tipoDocumento = 15 OrElse doc.tipoDocumento = tipi_docs.bolla OrElse doc.tipoDocumento = tipi_docs.trasferimento Then
+        If doc.tipoDocumento = TIPO_DOCUMENTO_FATTURA OrElse doc.tipoDocumento = TIPO_DOCUMENTO_FATT_PASS OrElse doc.tipoDocumento = TIPO_DOCUMENTO_NOTA_CRED OrElse doc.tipoDocumento = TIPO_DOCUMENTO_NOTA_CRED_PASS OrElse doc.tipoDocumento = tipi_docs.bolla OrElse doc.tipoDocumento = tipi_docs.trasferimento Then
             scritta_scadenze = ByteSplicer.Combine({e.LeftAlign,
                       e.PrintLine("MOD.PAGAMENTO     SCADENZA     PAGATO    IMPORTO")})
             Dim spa As String = ""
@@ -563,13 +563,13 @@ Partial Public Class MainPageClient
                 Dim formattoMessaggio As Integer = Me.doc.formatoMessaggi(i3)
                 Dim messaggio As String = Me.doc.messaggi(i3)
                 Select Case formattoMessaggio
-                    Case 0 ' NORMALE
+                    Case FORMATO_SCONTRINO_CARATTERE_STANDARD ' NORMALE
                         dati_messaggi_cortesia = ByteSplicer.Combine({dati_messaggi_cortesia, e.PrintLine(messaggio)})
-                    Case 1 '' BOLD
+                    Case FORMATO_SCONTRINO_CARATTERE_BOLD '' BOLD
                         dati_messaggi_cortesia = ByteSplicer.Combine({dati_messaggi_cortesia, e.SetStyles(PrintStyle.Bold), e.PrintLine(messaggio), e.SetStyles(PrintStyle.None)})
-                    Case 2 '' GRANDE
+                    Case FORMATO_SCONTRINO_CARATTERE_BOLD_ALT_DOPPIA '' GRANDE
                         dati_messaggi_cortesia = ByteSplicer.Combine({dati_messaggi_cortesia, e.SetStyles(PrintStyle.Bold), e.SetStyles(PrintStyle.DoubleHeight), e.PrintLine(messaggio), e.SetStyles(PrintStyle.None)})
-                    Case 8 'super grande
+                    Case FORMATO_SCONTRINO_CARATTERE_ALT_DOPPIA 'super grande
                         dati_messaggi_cortesia = ByteSplicer.Combine({dati_messaggi_cortesia, e.SetStyles(PrintStyle.DoubleHeight), e.PrintLine(messaggio), e.SetStyles(PrintStyle.None)})
                 End Select
 

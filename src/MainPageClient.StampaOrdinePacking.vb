@@ -185,7 +185,7 @@ Partial Public Class MainPageClient
         For Each rigo In ord.oggettiscan
             ' A value of 1 prints the VAT-inclusive line total, and anything else prints the net
             ' total. Example: prezzoIvato 12.20 x qt 3 = 36.60.
-            If ord.comePrezzi = 1 Then
+            If ord.comePrezzi = Documento.PREZZI_IVATI Then
                 prezzo_finale_riga = rigo.prezzoIvato * rigo.qt
                 str_prezzo = String.Format("{0:0.00}", prezzo_finale_riga)
             Else

@@ -143,47 +143,47 @@ Partial Public Class MainPageClient
         ' Codes with no assignment, and codes that are not listed, leave string_tipo_documento as
         ' it was from the previous call.
         Select Case doc.tipoDocumento
-            Case 5 'venduto
+            Case Documento.TIPO_DOCUMENTO_SCONTRINO 'venduto
                 string_tipo_documento = "Vendita al banco n. "
-            Case 3 'fattura
+            Case Documento.TIPO_DOCUMENTO_FATTURA 'fattura
                 string_tipo_documento = "Fattura n."
-            Case 2 'fattura
+            Case Documento.TIPO_DOCUMENTO_FATT_PASS 'fattura
                 string_tipo_documento = "Fattura n."
-            Case 4 'bolla
+            Case Documento.TIPO_DOCUMENTO_DDT 'bolla
                 string_tipo_documento = "DDT n."
-            Case 12 'bolla
+            Case Documento.TIPO_DOCUMENTO_DDT_PASS 'bolla
                 string_tipo_documento = "DDT n."
-            Case 1 'nota di credito
+            Case Documento.TIPO_DOCUMENTO_NOTA_CRED 'nota di credito
                 string_tipo_documento = "Nota di credito n. "
-            Case 15 'nota di credito
+            Case Documento.TIPO_DOCUMENTO_NOTA_CRED_PASS 'nota di credito
                 string_tipo_documento = "Nota di credito n. "
-            Case 8 'carico
+            Case Documento.TIPO_DOCUMENTO_CARICO 'carico
                 string_tipo_documento = "Carico n."
-            Case 10 'ordine reso
+            Case Documento.TIPO_DOCUMENTO_RESO 'ordine reso
                 string_tipo_documento = "Reso n."
-            Case 16 'ordine reso
+            Case Documento.TIPO_DOCUMENTO_RESO_A_FORN 'ordine reso
                 string_tipo_documento = "Reso n."
-            Case 11 'ordine scambio
+            Case Documento.TIPO_DOCUMENTO_SCAMBIO 'ordine scambio
                 string_tipo_documento = "Scambio n."
-            Case 26 'nota di credito con articoli per conto TERZI
+            Case Documento.TIPO_DOCUMENTO_NOTA_CRED_SEMPLIFICATA 'nota di credito con articoli per conto TERZI
                 string_tipo_documento = "Nota di credito n."
-            Case 17 'prima nota
+            Case Documento.TIPO_DOCUMENTO_PRIMA_NOTA 'prima nota
                 string_tipo_documento = "Prima nota n."
-            Case 22 'ricevuta fiscale
+            Case Documento.TIPO_DOCUMENTO_RICEVUTA_FISCALE 'ricevuta fiscale
                 string_tipo_documento = "Ricevuta fiscale n."
-            Case 23 'Vendita non contabilizzata fiscale
+            Case Documento.TIPO_DOCUMENTO_VENDITA_SENZA_DOC 'Vendita non contabilizzata fiscale
                 string_tipo_documento = "Vendita non contabilizzata n."
-            Case 24 'reso non contabilizzato
+            Case Documento.TIPO_DOCUMENTO_RESO_CLI_SENZA_DOC 'reso non contabilizzato
                 string_tipo_documento = "Reso non contabilizzato n."
-            Case 7 'ordine cliente
+            Case Documento.TIPO_DOCUMENTO_ORDINE 'ordine cliente
                 string_tipo_documento = "Ordine n."
-            Case 18 'preventivo
+            Case Documento.TIPO_DOCUMENTO_PREVENTIVO 'preventivo
                 string_tipo_documento = "Preventivo n."
-            Case 72 'gift card
+            Case Documento.TIPO_DOCUMENTO_GIFT_CARD 'gift card
                 string_tipo_documento = "Gift card n."
-            Case 74 'packing list
+            Case Documento.TIPO_DOCUMENTO_PACKING_LIST 'packing list
                 string_tipo_documento = "Packing list n."
-            Case 28 'corrispettivo
+            Case Documento.TIPO_DOCUMENTO_CORRISPETTIVO 'corrispettivo
                 string_tipo_documento = "Corrispettivo n."
             Case 6 'ordine acquisto
             Case 9 'ordine prodotto
