@@ -17,7 +17,7 @@ Public Class ConfiguraPos
             funzioniPOS.Connect(ipPos, CInt(portPos))
         Catch ex As Exception
             MessageBox.Show("Connessione non riuscita")
-            If LogIni Then scriviLogTx("ButtonConnect_Click - Connessione pos non riuscita - ip: " + ipPos + " - porta: " + portPos)
+            If LogIni Then ScriviLogTx("ButtonConnect_Click - Connessione pos non riuscita - ip: " + ipPos + " - porta: " + portPos)
         End Try
 
         ' Values are saved only when the status reads "Connesso".
@@ -28,7 +28,7 @@ Public Class ConfiguraPos
                 IniWrite(percorsoFileIni, "Pos", "ip", ipPos, False)
                 IniWrite(percorsoFileIni, "Pos", "port", portPos, False)
             Catch ex As Exception
-                scriviLogTx(" ButtonConnect_Click - Pos - errore scrittura nel file ini - " & ex.ToString)
+                ScriviLogTx(" ButtonConnect_Click - Pos - errore scrittura nel file ini - " & ex.ToString)
             End Try
         ElseIf funzioniPOS.connection_status = "Disconnesso" Then
             MessageBox.Show("Connessione non riuscita")

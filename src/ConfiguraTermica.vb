@@ -21,20 +21,20 @@ Public Class ConfiguraTermica
         Catch ex As Exception
             MainPageClient.networkDisconnectionTermica()
             MessageBox.Show("Connessione non riuscita ")
-            If LogIni Then scriviLogTx("ButtonConnect_Click - Connessione termica non riuscita - ip: " + ipTermica + " - porta: " + portTermica & " Eccezione:" + ex.ToString)
+            If LogIni Then ScriviLogTx("ButtonConnect_Click - Connessione termica non riuscita - ip: " + ipTermica + " - porta: " + portTermica & " Eccezione:" + ex.ToString)
         End Try
 
         If ok = True Then
             MainPageClient.networkDisconnectionTermica()
             MessageBox.Show("Parametri corretti, connessione riuscita")
-            If LogIni Then scriviLogTx("ButtonConnect_Click - Connessione termica - Parametri corretti, connessione riuscita")
+            If LogIni Then ScriviLogTx("ButtonConnect_Click - Connessione termica - Parametri corretti, connessione riuscita")
             ' Write errors are logged whether or not LogIni is set, and they do not stop the
             ' dialog from closing.
             Try
                 IniWrite(percorsoFileIni, "Termica", "ip", ipTermica, False)
                 IniWrite(percorsoFileIni, "Termica", "port", portTermica, False)
             Catch ex As Exception
-                scriviLogTx(" ButtonConnect_Click - termica - errore scrittura nel file ini - " & ex.ToString)
+                ScriviLogTx(" ButtonConnect_Click - termica - errore scrittura nel file ini - " & ex.ToString)
             End Try
         End If
 

@@ -46,8 +46,7 @@ Public Class ImpostazioniRCH
                 TryConnectionLabel.Text = "Tentativo di connessione in corso.."
                 TryConnectionLabel.ForeColor = Color.Black
                 ' Wait blocks the UI thread for one second.
-                Dim delay = Task.Delay(1000)
-                delay.Wait()
+                Task.Delay(1000).Wait()
                 isIpAvailable = IsHostAvailable(TextBoxIp.Text, 10000)
                 If isIpAvailable Then
 

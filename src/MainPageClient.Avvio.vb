@@ -144,23 +144,19 @@ Partial Public Class MainPageClient
             variabili.current_version = Application.ProductVersion
 
             Dim checkVersione As String = "https://" & variabili.server & "/checkVersClient.aspx"
-            Dim User As String = ""
-            Dim Password As String = ""
-            Dim testo As String = ""
-            Dim obj As Object = Nothing
-            variabili.update_version = funzioni.richiestaHTTP(checkVersione, User, Password, testo, obj, Nothing)
+            variabili.update_version = funzioni.richiestaHTTP(checkVersione, "", "", "", Nothing, Nothing)
 
             If variabili.update_version <> "" Then
-                Dim myArray() As String = Split(variabili.update_version, "-")
-                Dim myArray_current() As String = Split(variabili.current_version, ".")
+                Dim versione_aggiornamento() As String = Split(variabili.update_version, "-")
+                Dim versione_corrente() As String = Split(variabili.current_version, ".")
 
-                If Val(myArray(0)) > Val(myArray_current(0)) Then
+                If Val(versione_aggiornamento(0)) > Val(versione_corrente(0)) Then
                     Update_WelneVel()
                 Else
-                    If Val(myArray(1)) > Val(myArray_current(1)) And Val(myArray(0)) >= Val(myArray_current(0)) Then
+                    If Val(versione_aggiornamento(1)) > Val(versione_corrente(1)) And Val(versione_aggiornamento(0)) >= Val(versione_corrente(0)) Then
                         Update_WelneVel()
                     Else
-                        If Val(myArray(2)) > Val(myArray_current(2)) And Val(myArray(1)) >= Val(myArray_current(1)) And Val(myArray(0)) >= Val(myArray_current(0)) Then
+                        If Val(versione_aggiornamento(2)) > Val(versione_corrente(2)) And Val(versione_aggiornamento(1)) >= Val(versione_corrente(1)) And Val(versione_aggiornamento(0)) >= Val(versione_corrente(0)) Then
                             Update_WelneVel()
                         End If
                     End If

@@ -17,11 +17,6 @@ Imports DymoSDK.Implementations
 Partial Public Class MainPageClient
     Inherits System.Windows.Forms.Form
 
-#Region "variabili"
-
-
-#End Region
-
 #Region "dymo"
 
     Sub stampaEtichetteDymo(parametri() As String)
@@ -402,11 +397,11 @@ Partial Public Class MainPageClient
 
     Shared Function GetStatusEpson(ipEpson As String, protocolloEpson As Boolean) As String
         Dim respData As String = ""
-        Dim ProtocolloTexto As String = "http"
+        Dim protocollo As String = "http"
         If protocolloEpson Then
-            ProtocolloTexto = "https"
+            protocollo = "https"
         Else
-            ProtocolloTexto = "http"
+            protocollo = "http"
         End If
         ' POST Status request operator request with envelope
 
@@ -421,7 +416,7 @@ Partial Public Class MainPageClient
                                                                                                                          </printerCommand>
                                                                                                                      </soapenv:Body>
                                                                                                                  </soapenv:Envelope>"
-        Dim request As HttpWebRequest = CType(WebRequest.Create(ProtocolloTexto & "://" & ipEpson & "/cgi-bin/fpmate.cgi"), HttpWebRequest)
+        Dim request As HttpWebRequest = CType(WebRequest.Create(protocollo & "://" & ipEpson & "/cgi-bin/fpmate.cgi"), HttpWebRequest)
         request.Method = "POST"        ' The Method of the request
         request.ContentType = "text/xml; charset=utf-8"
         request.ServerCertificateValidationCallback = Function(sender, certificate, chain, sslPolicyErrors) sslPolicyErrors = System.Net.Security.SslPolicyErrors.None
@@ -521,7 +516,7 @@ Partial Public Class MainPageClient
             ScriviLogTx("OnChangedFileOlivetti - valore_num_scontrino=" & valore_num_scontrino)
             ScriviLogTx("OnChangedFileOlivetti - fine")
 
-            InviaRisultatoDortador(lastIdDocumentoOlivetti, valore_num_scontrino)
+            inviaRisultatoDortador(lastIdDocumentoOlivetti, valore_num_scontrino)
         Catch ex As Exception
             ScriviLogTx("OnChangedFileOlivetti - catch " & ex.ToString)
         End Try
@@ -590,7 +585,7 @@ Partial Public Class MainPageClient
 
 
         TryCast(sender, FileSystemWatcher).EnableRaisingEvents = False
-        InviaRisultatoDortador(lastIdDocumentoDitron, valore_num_scontrino)
+        inviaRisultatoDortador(lastIdDocumentoDitron, valore_num_scontrino)
 
 
         If LogIni Then    ' Se attivo scrive le impostazioni nel Log

@@ -97,8 +97,8 @@ Partial Public Class MainPageClient
                                 ' Plain text is encoded as code page 858 and preceded by the
                                 ' matching printer code page command, so the bytes and the printer
                                 ' table agree, euro sign included.
-                                Dim myMsg16() As Byte = System.Text.Encoding.GetEncoding("IBM00858").GetBytes(dato)
-                                temp = ByteSplicer.Combine(e.CodePage(CodePage.PC858_EURO), myMsg16, e.PrintLine(""))
+                                Dim testo_to_byte() As Byte = System.Text.Encoding.GetEncoding("IBM00858").GetBytes(dato)
+                                temp = ByteSplicer.Combine(e.CodePage(CodePage.PC858_EURO), testo_to_byte, e.PrintLine(""))
                             End If
                     End Select
                 End If

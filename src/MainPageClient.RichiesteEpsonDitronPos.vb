@@ -102,7 +102,7 @@ Partial Public Class MainPageClient
         e = New ESCPOS_NET.Emitters.EPSON()
 
 
-        Dim intestazioneXml = ByteSplicer.Combine(
+        Dim intestazioneTest = ByteSplicer.Combine(
                 e.PrintLine("------------------------------------------------"),
                 e.SetStyles(ESCPOS_NET.Emitters.PrintStyle.DoubleHeight),
                 e.PrintLine("CONNESSIONE RIUSCITA"),
@@ -111,16 +111,16 @@ Partial Public Class MainPageClient
                 e.SetStyles(ESCPOS_NET.Emitters.PrintStyle.None)
                 )
 
-        Dim piedeXml = ByteSplicer.Combine(
+        Dim piedeTest = ByteSplicer.Combine(
             e.PrintLine(""),
             e.PrintLine(""),
             e.FeedLines(3),
             e.FullCut
         )
 
-        Dim bytesXml = ByteSplicer.Combine(intestazioneXml, piedeXml)
+        Dim bytesTest = ByteSplicer.Combine(intestazioneTest, piedeTest)
 
-        Await printer.WriteAsync(bytesXml)
+        Await printer.WriteAsync(bytesTest)
     End Function
 
 

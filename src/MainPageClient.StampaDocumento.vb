@@ -70,10 +70,10 @@ Partial Public Class MainPageClient
             Dim strToChange As String = StripHTML(item)
             ' Text is encoded as code page 858 so the bytes match the PC858_EURO table selected on
             ' the printer, the table that holds the euro sign.
-            Dim peopleNames As Byte() = Encoding.GetEncoding("IBM00858").GetBytes(strToChange)
+            Dim line_to_byte As Byte() = Encoding.GetEncoding("IBM00858").GetBytes(strToChange)
             ' The code page command is put in front of the accumulated bytes, so it is in effect
             ' before the first sender line.
-            dati_testata_1 = ByteSplicer.Combine({e.CodePage(CodePage.PC858_EURO), dati_testata_1, peopleNames, e.PrintLine("")})
+            dati_testata_1 = ByteSplicer.Combine({e.CodePage(CodePage.PC858_EURO), dati_testata_1, line_to_byte, e.PrintLine("")})
             stato = stato + 1
         Next
 
@@ -91,8 +91,8 @@ Partial Public Class MainPageClient
         'destinatario
         For Each item In Me.destinatario
             Dim strToChange As String = StripHTML(item)
-            Dim peopleNames As Byte() = Encoding.GetEncoding("IBM00858").GetBytes(strToChange)
-            dati_testata_3 = ByteSplicer.Combine({e.CodePage(CodePage.PC858_EURO), dati_testata_3, peopleNames, e.PrintLine("")})
+            Dim line_to_byte As Byte() = Encoding.GetEncoding("IBM00858").GetBytes(strToChange)
+            dati_testata_3 = ByteSplicer.Combine({e.CodePage(CodePage.PC858_EURO), dati_testata_3, line_to_byte, e.PrintLine("")})
         Next
 
         ' With no recipient lines the block is only an alignment command, so no trailing blank
@@ -119,9 +119,9 @@ Partial Public Class MainPageClient
         For Each item In destinazione
             Dim strToChange As String = StripHTML(item)
             strToChange = strToChange.Replace("Seleziona", "")
-            Dim peopleNames As Byte() = Encoding.GetEncoding("IBM00858").GetBytes(strToChange)
+            Dim line_to_byte As Byte() = Encoding.GetEncoding("IBM00858").GetBytes(strToChange)
 
-            dati_testata_5 = ByteSplicer.Combine({e.CodePage(CodePage.PC858_EURO), dati_testata_5, peopleNames, e.PrintLine("")})
+            dati_testata_5 = ByteSplicer.Combine({e.CodePage(CodePage.PC858_EURO), dati_testata_5, line_to_byte, e.PrintLine("")})
         Next
 
         ' With no destination lines the "Resa / Destinazione" heading is dropped.
@@ -230,7 +230,7 @@ Partial Public Class MainPageClient
             End If
 
             Dim strAliquotaIva As String = ""
-            If riga.codice = "TAX_RITENUTA" Then
+            If riga.codice = TAX_RITENUTA Then
                 'appunto ho imposto zero per ritenute d'acconto
                 strAliquotaIva = "0%"
             Else
@@ -246,31 +246,31 @@ Partial Public Class MainPageClient
 
             Dim strToPrint As String = StripHTML(riga.codice + "  " + CStr(riga.qt) + "x  " + riga.descrizioneScontrino)
 
-            Dim taco As Byte() = Encoding.GetEncoding("IBM00858").GetBytes(strToPrint)
+            Dim riga_to_byte As Byte() = Encoding.GetEncoding("IBM00858").GetBytes(strToPrint)
             ' Without prices only the description is printed; this is the courtesy receipt that
             ' gets the messages and barcode at the end.
             If stampa_prezzi = True Then
                 If strSconto <> "" Then
                     dati_middle = ByteSplicer.Combine({e.CodePage(CodePage.PC858_EURO),
-                                               dati_middle, e.LeftAlign, taco, e.PrintLine("")})
+                                               dati_middle, e.LeftAlign, riga_to_byte, e.PrintLine("")})
                     dati_middle = ByteSplicer.Combine({e.CodePage(CodePage.PC858_EURO),
                                               dati_middle, e.RightAlign, e.PrintLine(strPrezzo + " " + strAliquotaIva)})
-                    Dim tacoSconto As Byte() = Encoding.GetEncoding("IBM00858").GetBytes("Sconto")
+                    Dim sconto_to_byte As Byte() = Encoding.GetEncoding("IBM00858").GetBytes("Sconto")
                     dati_middle = ByteSplicer.Combine({e.CodePage(CodePage.PC858_EURO),
-                                              dati_middle, e.LeftAlign, tacoSconto, e.PrintLine("")})
+                                              dati_middle, e.LeftAlign, sconto_to_byte, e.PrintLine("")})
                     dati_middle = ByteSplicer.Combine({e.CodePage(CodePage.PC858_EURO),
                                               dati_middle, e.RightAlign, e.PrintLine(strSconto + " " + strAliquotaIva),
                                               e.PrintLine("")})
                 Else
                     dati_middle = ByteSplicer.Combine({e.CodePage(CodePage.PC858_EURO),
-                                               dati_middle, e.LeftAlign, taco, e.PrintLine("")})
+                                               dati_middle, e.LeftAlign, riga_to_byte, e.PrintLine("")})
                     dati_middle = ByteSplicer.Combine({e.CodePage(CodePage.PC858_EURO),
                                               dati_middle, e.RightAlign, e.PrintLine(strPrezzo + " " + strAliquotaIva),
                                                e.PrintLine("")})
                 End If
             Else
                 dati_middle = ByteSplicer.Combine({e.CodePage(CodePage.PC858_EURO) _
-                                           , dati_middle, e.LeftAlign, taco, e.PrintLine(""), e.PrintLine("")})
+                                           , dati_middle, e.LeftAlign, riga_to_byte, e.PrintLine(""), e.PrintLine("")})
 
             End If
 
@@ -421,17 +421,17 @@ Partial Public Class MainPageClient
                             ' so the date length, and with it the fit, depend on it.
                             Dim spaces14 As String = New String(ChrW(32), 48 - stamperiamo.Length - s.dataPagamento.Date.ToShortDateString.Length - 7 - spa.Length - String.Format("{0:0.00}", s.importo).Length)
                             Dim strValues As String = stamperiamo & spaces14 & s.dataPagamento.Date.ToShortDateString + "     SI" + spa + String.Format("{0:0.00}", s.importo)
-                            Dim peopleNames As Byte() = Encoding.GetEncoding("IBM00858").GetBytes(strValues)
+                            Dim line_to_byte As Byte() = Encoding.GetEncoding("IBM00858").GetBytes(strValues)
                             dati_scadenze = ByteSplicer.Combine({e.CodePage(CodePage.PC858_EURO),
-                                               e.RightAlign, peopleNames, e.PrintLine("")})
+                                               e.RightAlign, line_to_byte, e.PrintLine("")})
                         Else
 
                             Dim spaces14 As String = New String(ChrW(32), 48 - s.modPagamento.modPagamento.Length - s.dataPagamento.Date.ToShortDateString.Length - 7 - spa.Length - String.Format("{0:0.00}", s.importo).Length)
                             Dim strValues As String = s.modPagamento.modPagamento & spaces14 & s.dataPagamento.Date.ToShortDateString + "     SI" + spa + String.Format("{0:0.00}", s.importo)
 
-                            Dim peopleNames As Byte() = Encoding.GetEncoding("IBM00858").GetBytes(strValues)
+                            Dim line_to_byte As Byte() = Encoding.GetEncoding("IBM00858").GetBytes(strValues)
                             dati_scadenze = ByteSplicer.Combine({e.CodePage(CodePage.PC858_EURO),
-                                               e.RightAlign, peopleNames, e.PrintLine("")})
+                                               e.RightAlign, line_to_byte, e.PrintLine("")})
 
                         End If
                     End If
@@ -465,18 +465,18 @@ Partial Public Class MainPageClient
                             ' line is 48 columns only when both dates format to the same length.
                             Dim spaces14 As String = New String(ChrW(32), 48 - stamperiamo.Length - s.dataPagamento.Date.ToShortDateString.Length - 7 - spa.Length - String.Format("{0:0.00}", s.importo).Length)
                             Dim strValues As String = stamperiamo & spaces14 & s.data.ToShortDateString + "     NO" + spa + String.Format("{0:0.00}", s.importo)
-                            Dim peopleNames As Byte() = Encoding.GetEncoding("IBM00858").GetBytes(strValues)
+                            Dim line_to_byte As Byte() = Encoding.GetEncoding("IBM00858").GetBytes(strValues)
                             dati_scadenze = ByteSplicer.Combine({e.CodePage(CodePage.PC858_EURO),
-                                                e.RightAlign, peopleNames, e.PrintLine("")})
+                                                e.RightAlign, line_to_byte, e.PrintLine("")})
                         Else
 
                             Dim spaces14 As String = New String(ChrW(32), 48 - s.modPagamento.modPagamento.Length - s.dataPagamento.Date.ToShortDateString.Length - 7 - spa.Length - String.Format("{0:0.00}", s.importo).Length)
                             Dim strValues As String = s.modPagamento.modPagamento & spaces14 & s.data.ToShortDateString + "     NO" + spa + String.Format("{0:0.00}", s.importo)
 
 
-                            Dim peopleNames As Byte() = Encoding.GetEncoding("IBM00858").GetBytes(strValues)
+                            Dim line_to_byte As Byte() = Encoding.GetEncoding("IBM00858").GetBytes(strValues)
                             dati_scadenze = ByteSplicer.Combine({e.CodePage(CodePage.PC858_EURO),
-                                                e.RightAlign, peopleNames, e.PrintLine("")})
+                                                e.RightAlign, line_to_byte, e.PrintLine("")})
 
                         End If
                     End If
@@ -494,12 +494,12 @@ Partial Public Class MainPageClient
                 Dim importo_residuo As Double = doc.totaleDovuto - importo_pagamento
                 Dim mypriceStr As String = String.Format("{0:0.00}", importo_residuo)
                 Dim mypriceLen As Integer = mypriceStr.Length
-                Dim resuduo_testo As String = "Residuo da concordare"
-                Dim mydescrizionelen As Integer = resuduo_testo.Length
+                Dim residuo_testo As String = "Residuo da concordare"
+                Dim mydescrizionelen As Integer = residuo_testo.Length
 
                 Dim leftspaces2 As String = New String(ChrW(32), 48 - mydescrizionelen - mypriceLen)
 
-                Dim str2Print As String = resuduo_testo + leftspaces2 + String.Format("{0:0.00}", importo_residuo)
+                Dim str2Print As String = residuo_testo + leftspaces2 + String.Format("{0:0.00}", importo_residuo)
                 dati_importo_residuo = ByteSplicer.Combine({e.LeftAlign,
                   e.PrintLine(str2Print)})
             End If
@@ -512,9 +512,9 @@ Partial Public Class MainPageClient
 
                 For k = 0 To s.modPagamento.contiCorrenti.Count - 1
                     Dim str2Print As String = s.modPagamento.contiCorrenti(k).getEtichetta + "  " + s.modPagamento.contiCorrenti(k).getCoordinate
-                    Dim peopleNames As Byte() = Encoding.GetEncoding("IBM00858").GetBytes(str2Print)
+                    Dim line_to_byte As Byte() = Encoding.GetEncoding("IBM00858").GetBytes(str2Print)
                     coordinate_bancarie = ByteSplicer.Combine({coordinate_bancarie, e.CodePage(CodePage.PC858_EURO),
-                       e.LeftAlign, peopleNames, e.PrintLine("")})
+                       e.LeftAlign, line_to_byte, e.PrintLine("")})
 
                     ' kk makes sure the COORDINATE BANCARIE heading is built once, and only when
                     ' at least one account exists.

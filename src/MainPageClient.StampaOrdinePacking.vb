@@ -50,7 +50,6 @@ Partial Public Class MainPageClient
         Dim i As Integer = 0
 
         Dim line As String
-        Dim line_to_byte As Byte()
         'aggiungi ragione sociale azienda+sede del mittente
         dati_ragione = e.CenterAlign()
 
@@ -425,7 +424,6 @@ Partial Public Class MainPageClient
         )
 
         Dim i As Integer = 0
-        Dim line_to_byte As Byte()
         Dim line As String
         For Each line In mittente
             If i = 0 Then

@@ -33,7 +33,7 @@ Partial Public Class MainPageClient
                     ScriviLogTx("arr_znum(0)= " & arr_znum(0))
                 End If
                 ' The result has the form "<value from getStrLungaNDaString>-<receipt number>".
-                Dim num_scontrino_completo As String = getStrLungaNDaString(arr_znum(0), 4, CStr(0), False) & "-" & num_scontrino
+                Dim num_scontrino_completo As String = getStrLungaNDaString(arr_znum(0), 4, "0", False) & "-" & num_scontrino
                 ScriviLogTx("OnChangedFileRCH - num_scontrino_completo= " & num_scontrino_completo)
 
                 inviaRisultatoDortador(lastIdDocumentoRCH, num_scontrino_completo)

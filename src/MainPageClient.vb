@@ -34,8 +34,8 @@ Partial Public Class MainPageClient
     ''' version, and the folder is created when first read. Changing the assembly version therefore
     ''' moves this folder and leaves files saved under the old version behind.
     ''' </summary>
-    Public Perclabel As String = System.Windows.Forms.Application.CommonAppDataPath.ToString
-    Public percJson As String = System.Windows.Forms.Application.CommonAppDataPath.ToString
+    Public Perclabel As String = System.Windows.Forms.Application.CommonAppDataPath
+    Public percJson As String = System.Windows.Forms.Application.CommonAppDataPath
     ''' <summary>
     ''' These values are separate codes, not bit flags. BOLD_ALT_DOPPIA is 2, while BOLD Or
     ''' ALT_DOPPIA would give 1 Or 8 = 9, so the codes must not be combined with Or.
@@ -145,7 +145,7 @@ Partial Public Class MainPageClient
     ''' <summary>
     ''' The trailing backslash lets a file name be appended directly, e.g. app_path + "file.json".
     ''' </summary>
-    Public app_path As String = System.Windows.Forms.Application.CommonAppDataPath.ToString + "\"
+    Public app_path As String = System.Windows.Forms.Application.CommonAppDataPath + "\"
     Public webclient As New WebClient
     Public client As HttpClient
     Public responseEpson As String = ""

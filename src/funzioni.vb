@@ -899,37 +899,37 @@ Public Module funzioni
     ''' minutes. DateValue on data is outside any Try, so an unreadable date raises.
     ''' </summary>
     Public Function strNowConverti(data As String, orario As String) As String
-        Dim ddd As DateTime = DateValue(data)
-        Dim ooo As DateTime
+        Dim dataValore As DateTime = DateValue(data)
+        Dim oraValore As DateTime
         Try
-            ooo = TimeValue(CType(orario, String))
+            oraValore = TimeValue(CType(orario, String))
         Catch ex As Exception
             Try
-                ooo = TimeValue(Replace(CType(orario, String), ".", ":"))
+                oraValore = TimeValue(Replace(CType(orario, String), ".", ":"))
             Catch ex1 As Exception
-                ooo = CDate(FormatDateTime(Now, DateFormat.LongTime))
-                ooo = DateAdd(DateInterval.Minute, 5, ooo)
+                oraValore = CDate(FormatDateTime(Now, DateFormat.LongTime))
+                oraValore = DateAdd(DateInterval.Minute, 5, oraValore)
             End Try
         End Try
 
-        Dim annoR As String = Year(ddd)
-        Dim meseR As String = Month(ddd)
+        Dim annoR As String = Year(dataValore)
+        Dim meseR As String = Month(dataValore)
         If meseR.Length < 2 Then
             meseR = "0" & meseR
         End If
-        Dim giornoR As String = DateAndTime.Day(ddd)
+        Dim giornoR As String = DateAndTime.Day(dataValore)
         If giornoR.Length < 2 Then
             giornoR = "0" & giornoR
         End If
-        Dim oreR As String = Hour(ooo)
+        Dim oreR As String = Hour(oraValore)
         If oreR.Length < 2 Then
             oreR = "0" & oreR
         End If
-        Dim minutiR As String = Minute(ooo)
+        Dim minutiR As String = Minute(oraValore)
         If minutiR.Length < 2 Then
             minutiR = "0" & minutiR
         End If
-        Dim secondiR As String = Second(ooo)
+        Dim secondiR As String = Second(oraValore)
         If secondiR.Length < 2 Then
             secondiR = "0" & secondiR
         End If
@@ -998,37 +998,37 @@ Public Module funzioni
     ''' Unreadable parts default to the 1900 sentinel date and midnight instead of raising.
     ''' </summary>
     Public Function strNowConvertiImport(data As String, orario As String) As String
-        Dim ddd As DateTime
+        Dim dataValore As DateTime
         Try
-            ddd = DateValue(data)
+            dataValore = DateValue(data)
         Catch ex As Exception
-            ddd = DateValue("01/01/1900")
+            dataValore = DateValue("01/01/1900")
         End Try
-        Dim ooo As DateTime
+        Dim oraValore As DateTime
         Try
-            ooo = TimeValue(orario)
+            oraValore = TimeValue(orario)
         Catch ex As Exception
-            ooo = CDate(FormatDateTime(CDate("00:00"), DateFormat.ShortTime))
+            oraValore = CDate(FormatDateTime(CDate("00:00"), DateFormat.ShortTime))
         End Try
 
-        Dim annoR As String = Year(ddd)
-        Dim meseR As String = Month(ddd)
+        Dim annoR As String = Year(dataValore)
+        Dim meseR As String = Month(dataValore)
         If meseR.Length < 2 Then
             meseR = "0" & meseR
         End If
-        Dim giornoR As String = DateAndTime.Day(ddd)
+        Dim giornoR As String = DateAndTime.Day(dataValore)
         If giornoR.Length < 2 Then
             giornoR = "0" & giornoR
         End If
-        Dim oreR As String = Hour(ooo)
+        Dim oreR As String = Hour(oraValore)
         If oreR.Length < 2 Then
             oreR = "0" & oreR
         End If
-        Dim minutiR As String = Minute(ooo)
+        Dim minutiR As String = Minute(oraValore)
         If minutiR.Length < 2 Then
             minutiR = "0" & minutiR
         End If
-        Dim secondiR As String = Second(ooo)
+        Dim secondiR As String = Second(oraValore)
         If secondiR.Length < 2 Then
             secondiR = "0" & secondiR
         End If
@@ -1245,25 +1245,25 @@ Public Module funzioni
     ''' list gives "]", and Nothing elements show as empty slots.
     ''' </summary>
     Public Function stampaArrayList(ByVal arr As ArrayList) As String
-        Dim arrStrimg As String = "[ "
+        Dim arrString As String = "[ "
         For Each elem As Object In arr
             If elem Is Nothing Then
-                arrStrimg = arrStrimg & " - "
+                arrString = arrString & " - "
             Else
-                arrStrimg = arrStrimg & elem.ToString & " - "
+                arrString = arrString & elem.ToString & " - "
             End If
         Next
-        arrStrimg = Left(arrStrimg, arrStrimg.Length - 2) & "]"
-        Return arrStrimg
+        arrString = Left(arrString, arrString.Length - 2) & "]"
+        Return arrString
     End Function
 
     Public Function stampaArrByte(ByVal arr() As Byte) As String
-        Dim arrStrimg As String = "[ "
+        Dim arrString As String = "[ "
         For Each elem As Byte In arr
-            arrStrimg = arrStrimg & elem.ToString & " - "
+            arrString = arrString & elem.ToString & " - "
         Next
-        arrStrimg = Left(arrStrimg, arrStrimg.Length - 2) & "]"
-        Return arrStrimg
+        arrString = Left(arrString, arrString.Length - 2) & "]"
+        Return arrString
     End Function
 
     ''' <summary>

@@ -99,7 +99,7 @@ Public Class funzioniPOS
     Public Shared Function AckMessage() As Byte()
         ' Overwrites the Shared LRC. Each request builder recomputes it before use.
         LRC = Calculatelrc(ack_char & etx)
-        Dim ack_message As String = String.Format(ack_char & etx & LRC)
+        Dim ack_message As String = ack_char & etx & LRC
         Dim messageBytes() As Byte = ASCII.GetBytes(ack_message)
         Return messageBytes
     End Function
@@ -399,16 +399,16 @@ Public Class funzioniPOS
 
         Dim decimals As Integer = parteDecimale(Prezzo)
         Dim decimalsString As String = getStrLungaNDaInteger(decimals.ToString, 2)   ' 0 diventa "00" e 10 rimane 10
-        Dim tempi As String = Fix(Prezzo).ToString
-        tempi = Replace(tempi, ",", "")
-        tempi = Replace(tempi, ".", "")
+        Dim prezzoFormattato As String = Fix(Prezzo).ToString
+        prezzoFormattato = Replace(prezzoFormattato, ",", "")
+        prezzoFormattato = Replace(prezzoFormattato, ".", "")
         If quanteCifrePrimaDellaVirgola = -1 Then
-            tempi = tempi & decimalsString
+            prezzoFormattato = prezzoFormattato & decimalsString
         Else
-            tempi = getStrLungaNDaInteger(tempi, quanteCifrePrimaDellaVirgola) & decimalsString
+            prezzoFormattato = getStrLungaNDaInteger(prezzoFormattato, quanteCifrePrimaDellaVirgola) & decimalsString
         End If
 
-        Return tempi
+        Return prezzoFormattato
     End Function
     ''' <summary>
     ''' Returns 0 for DBNull, Nothing, non-numeric text, a failed conversion and either infinity.

@@ -9,7 +9,7 @@ Public Module variabili
     ''' Reading CommonAppDataPath creates the folder if it is missing; both daily log files are
     ''' written here.
     ''' </summary>
-    Public percTmp As String = Application.CommonAppDataPath.ToString
+    Public percTmp As String = Application.CommonAppDataPath
 
     ' File Config Client
     Public server As String = ""
