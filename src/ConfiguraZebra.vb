@@ -75,7 +75,7 @@ Public Class ConfiguraZebra
 
         If variabili.tipoComunicazioneZebra = COMUNICAZIONE_ZEBRA_TCP Then
 
-            Dim bool As Boolean = False
+            Dim connesso As Boolean = False
 
             'TCP connection
             variabili.ipZebra = TextBoxIp.Text
@@ -90,10 +90,10 @@ Public Class ConfiguraZebra
                 'Open connection
                 zebraTcp.Open()
 
-                bool = zebraTcp.Connected
+                connesso = zebraTcp.Connected
 
             Catch exConn As Exception
-                bool = False
+                connesso = False
                 If variabili.LogIni Then scriviLog.ScriviLogTx("AddZebraButton_Click - Connessione zebra non riuscita - ip: " & variabili.ipZebra & " - porta: " & variabili.portZebra & " Eccezione:" & exConn.ToString)
                 ' Failure replaces the shared values with placeholder text, and nothing is written
                 ' to the ini file.
@@ -103,7 +103,7 @@ Public Class ConfiguraZebra
             End Try
 
 
-            If bool = True Then
+            If connesso = True Then
                 'Close connection
                 zebraTcp.Close()
                 zebraTcp = Nothing
@@ -111,7 +111,7 @@ Public Class ConfiguraZebra
 
                 If variabili.LogIni Then scriviLog.ScriviLogTx("AddZebraButton_Click - Connessione Zebra - Parametri corretti, connessione riuscita")
 
-                'registro nel file ini la nuova__ip e__porta  
+                'registro nel file ini il nuovo ip e la porta
                 Try
                     ' The ini file is updated only after a successful open; write errors are
                     ' logged even with logging off.
@@ -128,10 +128,10 @@ Public Class ConfiguraZebra
             Me.Close()
 
 
-        ElseIf variabili.tipoComunicazioneZebra = COMUNICAZIONE_ZEBRA_USB Then '2-> USB e 1-> ip
+        ElseIf variabili.tipoComunicazioneZebra = COMUNICAZIONE_ZEBRA_USB Then
             If ChooseZebraComboBox.SelectedItem Is Nothing Then Exit Sub
             Dim usbaddressdes As String = CType(ChooseZebraComboBox.SelectedItem, ConfiguraZebra.ComboboxItem).Value.ToString()
-            'scrivo se__non__ho__già la descrizione della usb
+            'scrivo se non ho già la descrizione della usb
             If variabili.usbaddressZebra <> usbaddressdes Then
                 ' With the key still at its placeholder, the form closes without saving the
                 ' address.

@@ -9,8 +9,6 @@ Imports Path = System.IO.Path
 Imports Newtonsoft.Json.Linq
 Imports System.IO.Ports
 Imports System.Reflection.Emit
-Imports SdkApi
-Imports SdkApi.Modules.Desktop
 Imports System.Xml
 Imports System.Text
 Imports System.Data.SqlTypes
@@ -29,7 +27,6 @@ Imports DymoSDK.Implementations
 Imports System.Xml.Linq
 Imports System.IO.Compression
 Imports System.Drawing.Text
-Imports System.Runtime.Intrinsics.Arm
 Imports System.Threading
 Partial Public Class MainPageClient
     Inherits System.Windows.Forms.Form

@@ -2,8 +2,6 @@ Imports System.Drawing.Printing
 Imports ESCPOS_NET
 Imports Microsoft.AspNet.SignalR.Client
 Imports Microsoft.AspNet.SignalR.Client.Hubs
-Imports SdkApi.Desktop
-Imports SdkApi.Desktop.Model
 
 Partial Public Class MainPageClient
     Inherits System.Windows.Forms.Form

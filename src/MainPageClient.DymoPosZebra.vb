@@ -4,7 +4,6 @@ Imports System.Threading.Thread
 Imports Microsoft.VisualBasic.FileIO
 Imports Newtonsoft.Json
 
-Imports SdkApi
 Imports Microsoft.AspNet.SignalR.Client
 
 Imports System.Security.Cryptography.X509Certificates
@@ -339,18 +338,18 @@ Partial Public Class MainPageClient
         IniWrite(percorsoFileIni, "General", "key", "inserire key", False)
         key_cassa = IniRead(percorsoFileIni, "General", "key", "", False)
 
-        If tipoCassa <> TIPO_CASSA_SCONOSCIUTO Then
+        If tipoCassa <> TipoCassa.NONDEFINITO Then
 
             Select Case tipoCassa
 
-                Case TIPO_CASSA_OLIVETTI
+                Case TipoCassa.OLIVETTI
                     IniWrite(percorsoFileIni, "Olivetti", "path", Application.StartupPath, False)
                     IniWrite(percorsoFileIni, "Olivetti", "nomefile", "", False)
                     IniWrite(percorsoFileIni, "Olivetti", "nomefileRis", "", False)
                     olivettiNomeFile = ""
                     olivettiNomeFileRis = ""
 
-                Case TIPO_CASSA_DITRON
+                Case TipoCassa.DITRON
                     IniWrite(percorsoFileIni, "Ditron", "path", Application.StartupPath, False)
                     IniWrite(percorsoFileIni, "Ditron", "nomefile", "", False)
                     IniWrite(percorsoFileIni, "Ditron", "nomefileRis", "", False)
@@ -358,7 +357,7 @@ Partial Public Class MainPageClient
                     ipCassaDitron = "inserire ip"
                     ditronNomeFile = ""
 
-                Case TIPO_CASSA_WPOS
+                Case TipoCassa.WPOS
                     IniWrite(percorsoFileIni, "WPOS", "path", Application.StartupPath, False)
                     IniWrite(percorsoFileIni, "WPOS", "chiaveWpos", "", False)
                     IniWrite(percorsoFileIni, "WPOS", "com", "1", False)
@@ -366,7 +365,7 @@ Partial Public Class MainPageClient
                     wposPathRis = Application.StartupPath
                     wposKey = ""
                     wposCom = IniRead(percorsoFileIni, "WPOS", "com", "", False)
-                Case TIPO_CASSA_RCH
+                Case TipoCassa.RCH
                     IniWrite(percorsoFileIni, "RCH", "path", Application.StartupPath, False)
                     IniWrite(percorsoFileIni, "RCH", "nomefile", "scontrino.txt", False)
                     IniWrite(percorsoFileIni, "RCH", "ip", "inserire ip", False)
@@ -374,7 +373,7 @@ Partial Public Class MainPageClient
                     RCHNomeFile = "scontrino.txt"
                     RCHNomeFileRis = "scontrino.OK"
 
-                Case TIPO_CASSA_EPSON
+                Case TipoCassa.EPSON
                     IniWrite(percorsoFileIni, "Epson", "ip", "inserire ip", False)
                     IniWrite(percorsoFileIni, "Epson", "protocollo", "False", False)
                     ipCassaEpson = "inserire ip"
@@ -385,7 +384,7 @@ Partial Public Class MainPageClient
 
         End If
 
-        tipoCassa = TIPO_CASSA_SCONOSCIUTO
+        tipoCassa = TipoCassa.NONDEFINITO
         nomeCassa = ""
         IniWrite(percorsoFileIni, "Interfaccia", "nomecassa", "", False)
         IniWrite(percorsoFileIni, "Interfaccia", "protocollocassa", "[non assegnato]", False)
@@ -445,7 +444,7 @@ Partial Public Class MainPageClient
         watcher.Path = percorso
 
 
-        If tipocassa = TIPO_CASSA_DITRON Then
+        If tipocassa = CASSA_DITRON Then
             ' Se è ditron bisogna eliminare il file_esito prima di tutto.
             Dim file_esito_da_eliminare As String = Microsoft.VisualBasic.FileIO.FileSystem.CombinePath(percorso, nomefile)
 
@@ -479,19 +478,19 @@ Partial Public Class MainPageClient
 
         Select Case tipocassa
 
-            Case TIPO_CASSA_OLIVETTI
+            Case CASSA_OLIVETTI
                 lastIdDocumentoOlivetti = iddocumento
                 AddHandler watcher.Changed, New FileSystemEventHandler(AddressOf OnChangedFileOlivetti)
 
-            Case TIPO_CASSA_DITRON
+            Case CASSA_DITRON
                 lastIdDocumentoDitron = iddocumento
                 AddHandler watcher.Created, New FileSystemEventHandler(AddressOf OnCreatedFileDitron)
 
-            Case TIPO_CASSA_RCH
+            Case CASSA_RCH
                 lastIdDocumentoRCH = iddocumento
                 AddHandler watcher.Changed, New FileSystemEventHandler(AddressOf OnChangedFileRCH)
 
-            Case TIPO_CASSA_WPOS
+            Case CASSA_WPOS
                 lastIdDocumentoWPOS = iddocumento
                 AddHandler watcher.Changed, New FileSystemEventHandler(AddressOf OnChangedFileWpos)
 

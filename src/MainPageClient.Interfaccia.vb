@@ -1,5 +1,4 @@
 Imports System.Drawing.Printing
-Imports SdkApi.Desktop.DesktopWinAPI
 Imports System.Text
 Imports System.IO.Ports
 Imports System.Text.RegularExpressions
@@ -9,7 +8,6 @@ Imports Microsoft.AspNet.SignalR
 Imports Microsoft.AspNet.SignalR.Client
 Imports Newtonsoft.Json
 Imports System.Data.SqlClient
-Imports SdkApi.Desktop.Pos
 Imports System.Net.Sockets
 Imports System.Windows.Forms.VisualStyles.VisualStyleElement.Window
 Imports System.Management
@@ -21,7 +19,6 @@ Imports DymoSDK.Interfaces
 Imports DymoSDK.Implementations
 Imports System.Security.Cryptography.X509Certificates
 Imports System.Net.Http
-Imports System.Net.Http.Json
 
 Partial Public Class MainPageClient
 	Inherits System.Windows.Forms.Form

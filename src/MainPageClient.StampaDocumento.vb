@@ -12,7 +12,6 @@ Imports Microsoft.AspNet.SignalR.Client
 Imports System.Net.Http
 Imports System.Net.Http.Headers
 
-Imports WelneVel.mainSocket
 Imports System.Drawing.Imaging
 Imports System.Drawing.Printing
 Imports ESCPOS_NET.Utilities

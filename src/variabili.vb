@@ -71,13 +71,6 @@ Public Module variabili
     Public Const CASSA_EPSON As Integer = 5
     Public Const CASSA_RCH As Integer = 6
 
-    Public Const TIPO_CASSA_SCONOSCIUTO As Integer = 0
-    Public Const TIPO_CASSA_OLIVETTI As Integer = CASSA_OLIVETTI
-    Public Const TIPO_CASSA_DITRON As Integer = CASSA_DITRON
-    Public Const TIPO_CASSA_WPOS As Integer = CASSA_WPOS
-    Public Const TIPO_CASSA_EPSON As Integer = CASSA_EPSON
-    Public Const TIPO_CASSA_RCH As Integer = CASSA_RCH
-
     ''' <summary>
     ''' Ditron and RCH both use 0 and 1 for their channel, so tipoComunicazioneCassa only means
     ''' something together with tipoCassa.
@@ -131,7 +124,7 @@ Namespace Casse
 ''' its own namespace so that the variable variabili.tipoCassa, typed with it, keeps its name.
 ''' </summary>
 Public Enum TipoCassa
-    NONDEFINITO = TIPO_CASSA_SCONOSCIUTO
+    NONDEFINITO = 0
     OLIVETTI = CASSA_OLIVETTI
     DITRON = CASSA_DITRON
     WPOS = CASSA_WPOS
