@@ -1,4 +1,4 @@
-' Issue 10: the update check at start, against the hub stand-in's HTTPS update server on port 443.
+' The update check at start, against the hub stand-in's HTTPS update server on port 443.
 Imports System.Diagnostics
 Imports System.IO.Compression
 

@@ -1,4 +1,4 @@
-' Issue 2: start, tray, Info and Diagnostica, each as a user runs them.
+' Start, tray, Info and Diagnostica, each as a user runs them.
 <TestFixture, NonParallelizable>
 Public Class Avvio
 

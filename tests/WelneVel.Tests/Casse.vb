@@ -1,4 +1,4 @@
-' Issue 4: the cash registers driven by files, with the file-driver stand-in.
+' The cash registers driven by files, with the file-driver stand-in.
 <TestFixture, NonParallelizable>
 Public Class Casse
     Private _driver As DriverFile

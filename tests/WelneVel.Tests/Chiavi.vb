@@ -1,4 +1,4 @@
-' Issue 3: key setup, login, delete and the 60 s refresh of each device type against the hub stand-in.
+' Key setup, login, delete and the 60 s refresh of each device type against the hub stand-in.
 <TestFixture, NonParallelizable>
 Public Class Chiavi
 

@@ -1,4 +1,4 @@
-' Issue 7: the Dymo label printer, printing into the printer folders of the DYMO SDK stand-in.
+' The Dymo label printer, printing into the printer folders of the DYMO SDK stand-in.
 <TestFixture, NonParallelizable>
 Public Class Dymo
 

@@ -1,4 +1,4 @@
-' Issue 8: the card-payment POS terminal, against the terminal stand-in.
+' The card-payment POS terminal, against the terminal stand-in.
 <TestFixture, NonParallelizable>
 Public Class Pos
     Private _terminale As TerminalePos

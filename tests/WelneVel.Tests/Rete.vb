@@ -1,4 +1,4 @@
-' Issue 5: the cash registers over the network (Ditron API, RCH API, Epson), against the register stand-ins.
+' The cash registers over the network (Ditron API, RCH API, Epson), against the register stand-ins.
 <TestFixture, NonParallelizable>
 Public Class Rete
     Private _casse As CasseRete

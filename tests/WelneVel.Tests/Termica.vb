@@ -1,4 +1,4 @@
-' Issue 6: the thermal ESC/POS printer, printing to the printer stand-in.
+' The thermal ESC/POS printer, printing to the printer stand-in.
 <TestFixture, NonParallelizable>
 Public Class Termica
     Private _stampante As StampanteTcp

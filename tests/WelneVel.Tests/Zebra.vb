@@ -1,4 +1,4 @@
-' Issue 9: the Zebra label printer over TCP (the printer stand-in) and USB (a device file).
+' The Zebra label printer over TCP (the printer stand-in) and USB (a device file).
 <TestFixture, NonParallelizable>
 Public Class Zebra
     Private Const ZPL As String = "^XA^FO50,50^A0N,40,40^FDLDV 0001^FS^BY2^FO50,120^BCN,80,Y,N,N^FD123456789^FS^XZ"
