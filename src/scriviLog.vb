@@ -14,10 +14,10 @@ Module scriviLog
             If giornoLog.Length = 1 Then giornoLog = "0" & giornoLog
             Dim nomeFileLog As String = CStr(DateAndTime.Year(DateAndTime.Now)) & meseLog & giornoLog
 
-            Dim filestream As String = variabili.percTmp & "\LOG" & nomeFileLog & ".txt"
+            Dim percorsoFileLog As String = variabili.percTmp & "\LOG" & nomeFileLog & ".txt"
 
             ' True opens the file in append mode, so all calls on the same day share one file.
-            Using swFrom = New System.IO.StreamWriter(filestream, True, System.Text.Encoding.UTF8)
+            Using swLog = New System.IO.StreamWriter(percorsoFileLog, True, System.Text.Encoding.UTF8)
 
                 Dim d1 = DateAndTime.Now
 
@@ -27,11 +27,11 @@ Module scriviLog
                 If milisec.Length = 1 Then milisec = "0" & milisec
                 If milisec.Length = 2 Then milisec = "0" & milisec
 
-                swFrom.Write(FormatDateTime(d1, DateFormat.LongTime) & "." & milisec & " -> " & vbTab)
-                swFrom.WriteLine(note)
+                swLog.Write(FormatDateTime(d1, DateFormat.LongTime) & "." & milisec & " -> " & vbTab)
+                swLog.WriteLine(note)
             End Using
 
-            Return filestream
+            Return percorsoFileLog
 
         Catch ex As Exception
 
@@ -51,17 +51,17 @@ Module scriviLog
         If giornoLog.Length = 1 Then giornoLog = "0" & giornoLog
         Dim nomeFileLog As String = CStr(DateAndTime.Year(DateAndTime.Now)) & meseLog & giornoLog
 
-        Dim filestream As String = variabili.percTmp & "\LOGERRORE" & nomeFileLog & ".txt"
-        Using swFrom = New System.IO.StreamWriter(filestream, True, System.Text.Encoding.UTF8)
+        Dim percorsoFileLog As String = variabili.percTmp & "\LOGERRORE" & nomeFileLog & ".txt"
+        Using swLog = New System.IO.StreamWriter(percorsoFileLog, True, System.Text.Encoding.UTF8)
 
             Dim d1 = DateAndTime.Now
             Dim milisec = CStr(d1.Millisecond)
             If milisec.Length = 1 Then milisec = "0" & milisec
             If milisec.Length = 2 Then milisec = "0" & milisec
-            swFrom.Write(FormatDateTime(d1, DateFormat.LongTime) & "." & milisec & " -> " & vbTab)
-            swFrom.WriteLine(note)
+            swLog.Write(FormatDateTime(d1, DateFormat.LongTime) & "." & milisec & " -> " & vbTab)
+            swLog.WriteLine(note)
         End Using
-        Return filestream
+        Return percorsoFileLog
 
     End Function
 
