@@ -50,7 +50,15 @@ Public Class Programma
     ''' <summary>Ends the program, then writes settings.ini: [General] pointing at the hub stand-in, then the given lines.</summary>
     Public Shared Sub Impostazioni(ParamArray righe As String())
         Esci()
-        File.WriteAllLines("settings.ini", {"[General]", "server=127.0.0.1", "port=" & PortaHub}.Concat(righe))
+        ' A login reply of the run just ended may still be writing the file.
+        Attendi(Function()
+                    Try
+                        File.WriteAllLines("settings.ini", {"[General]", "server=127.0.0.1", "port=" & PortaHub}.Concat(righe))
+                        Return True
+                    Catch ex As IOException
+                        Return False
+                    End Try
+                End Function, "settings.ini to be free", 5)
     End Sub
 
     Public Shared Function Ini(sezione As String, chiave As String) As String
