@@ -232,7 +232,7 @@ Partial Public Class MainPageClient
                         objWriter = New StreamWriter(nomefile, True)
                     ElseIf tipoComunicazioneCassa = COMUNICAZIONE_DITRON_API Then
                         If LogIni Then ScriviLogTx("MainPageClient.vb - printScontrino - COMUNICAZIONE_DITRON_API")
-                        Dim XmlText As String = "INFO CODICE=10" & vbLf
+                        Dim info_codice_10 As String = "INFO CODICE=10" & vbLf
 
                         Dim strScontrinoArr As String() = strScontrino.Split(New String() {vbLf}, StringSplitOptions.None)
                         Dim numero_righe_scontrino As Integer = strScontrinoArr.Length - 1
@@ -248,7 +248,7 @@ Partial Public Class MainPageClient
                             End If
                             If idDocumento >= 0 Then
                                 If numero_righe_scontrino = contatore_stampa_scontrino Then
-                                    Dim risposta As String = APIRequestDitronAsync(ipCassaDitron, XmlText).Result
+                                    Dim risposta As String = APIRequestDitronAsync(ipCassaDitron, info_codice_10).Result
                                     Dim numerodocumento = FormattaNumeroScontrino(risposta)
                                     inviaRisultatoDortador(idDocumento, numerodocumento)
                                     If LogIni Then ScriviLogTx("MainPageClient.vb printScontrino inviaRisultatoDortador riuscito! ")
@@ -373,21 +373,21 @@ Partial Public Class MainPageClient
         Dim decl As XDeclaration
         decl = New XDeclaration("1.0", "UTF-8", "yes")
 
-        Dim x As XElement
-        x = New XElement("Service")
+        Dim servizio As XElement
+        servizio = New XElement("Service")
         Dim array_stringscontrino_rch = stringscontrino_rch.Split({vbLf}, StringSplitOptions.None)
         For Each stringa As String In array_stringscontrino_rch
-            x.Add(New XElement("cmd", stringa))
+            servizio.Add(New XElement("cmd", stringa))
         Next
 
-        Dim doc = New XDocument(decl, x)
+        Dim documentoXml = New XDocument(decl, servizio)
         responseRCH = ""
         Dim httpWReq As HttpWebRequest = CType(WebRequest.Create("http://" & ip_cassaRCH & "/service.cgi"), HttpWebRequest)
         httpWReq.Method = "POST"
         httpWReq.ContentType = "text/xml; charset=utf-8"
 
         Using streamWriter As New StreamWriter(httpWReq.GetRequestStream())
-            streamWriter.WriteLine(doc)
+            streamWriter.WriteLine(documentoXml)
         End Using
 
         ' Get the response from the server

@@ -130,11 +130,11 @@ Public Class funzioniPOS
                         ' and the "0" at 9, the same layout as the request. The last character is
                         ' the LRC, so ETX sits at Length - 2. A reply shorter than these offsets
                         ' throws, and the Catch ends the loop.
-                        If ACK AndAlso message.StartsWith(stx) AndAlso System.Linq.Enumerable.ElementAt(message, 10) = "E" AndAlso message(message.Length - 2) = etx Then
+                        If ACK AndAlso message.StartsWith(stx) AndAlso message(10) = "E" AndAlso message(message.Length - 2) = etx Then
                             terminalIdresponse = message.Substring(1, 8)
                             ' Index 12 is the result code. "0" means approved, and anything else
                             ' is treated as a refusal.
-                            If System.Linq.Enumerable.ElementAt(message, 12) = "0" Then  ' controllore la risposta 0 3 corretta
+                            If message(12) = "0" Then  ' controllore la risposta 0 3 corretta
                                 payment_result = "Transazione approvata"
                                 ' The first tag found anywhere in the reply decides the type. With
                                 ' none found, transaction_type stays empty.
@@ -208,7 +208,7 @@ Public Class funzioniPOS
                         ElseIf data(0) = 21 Then
                             Dim bad_luhn_byte = data(1)
                         End If
-                        If ACK AndAlso message.StartsWith(stx) AndAlso System.Linq.Enumerable.ElementAt(message, 10) = "s" AndAlso message(message.Length - 2) = etx Then
+                        If ACK AndAlso message.StartsWith(stx) AndAlso message(10) = "s" AndAlso message(message.Length - 2) = etx Then
                             terminalIdresponse = message.Substring(1, 8)
                             ' Ten characters in DDMMYYHHMM form, split after the loop.
                             datetime_status = message.Substring(21, 10)
@@ -244,9 +244,9 @@ Public Class funzioniPOS
                         ElseIf data(0) = 21 Then
                             Dim bad_luhn_byte = data(1)
                         End If
-                        If ACK AndAlso message.StartsWith(stx) AndAlso System.Linq.Enumerable.ElementAt(message, 10) = "T" AndAlso message(message.Length - 2) = etx Then
+                        If ACK AndAlso message.StartsWith(stx) AndAlso message(10) = "T" AndAlso message(message.Length - 2) = etx Then
                             terminalIdresponse = message.Substring(1, 8)
-                            If System.Linq.Enumerable.ElementAt(message, 12) = "0" Then  ' controllore la 0 corretta
+                            If message(12) = "0" Then  ' controllore la 0 corretta
                                 totals_result = "Operazione effettuata"
                                 ' Sixteen digits in cents: "0000000000012550" becomes 125.5,
                                 ' formatted with the current culture.
@@ -265,9 +265,9 @@ Public Class funzioniPOS
                         ElseIf data(0) = 21 Then
                             Dim bad_luhn_byte = data(1)
                         End If
-                        If ACK AndAlso message.StartsWith(stx) AndAlso System.Linq.Enumerable.ElementAt(message, 10) = "C" AndAlso message(message.Length - 2) = etx Then
+                        If ACK AndAlso message.StartsWith(stx) AndAlso message(10) = "C" AndAlso message(message.Length - 2) = etx Then
                             terminalIdresponse = message.Substring(1, 8)
-                            If System.Linq.Enumerable.ElementAt(message, 12) = "0" Then  ' controllore la 0 corretta
+                            If message(12) = "0" Then  ' controllore la 0 corretta
                                 closure_result = "Operazione effettuata"
                                 closure_total = (cDouble(message.Substring(13, 16)) / 100).ToString
                             Else
@@ -585,8 +585,8 @@ Public Class funzioniPOS
             Dim operation_code As String = "0"
             Dim message As String = terminalID & "0T" & ecrID & operation_code & "0000000"
             LRC = Calculatelrc(stx & message & etx)
-            Dim closureMessage As String = stx & message & etx & LRC
-            Dim messageBytes() As Byte = ASCII.GetBytes(closureMessage)
+            Dim totalsMessage As String = stx & message & etx & LRC
+            Dim messageBytes() As Byte = ASCII.GetBytes(totalsMessage)
             Try
                 stream.Write(messageBytes, 0, messageBytes.Length)
             Catch ex As Exception
