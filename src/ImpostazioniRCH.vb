@@ -64,7 +64,7 @@ Public Class ImpostazioniRCH
                     End Try
 
                     If LogIni Then
-                        Scrivilogtx(DateTime.Now & "-> " & "ImpostazioniRCH - errorCode=> " & errorCode & " indirizzo ip inserito => " & TextBoxIp.Text)
+                        ScriviLogTx(DateTime.Now & "-> " & "ImpostazioniRCH - errorCode=> " & errorCode & " indirizzo ip inserito => " & TextBoxIp.Text)
                     End If
 
                     ' errorCode is a String, so it is converted to a number here. Non-numeric text
@@ -74,7 +74,7 @@ Public Class ImpostazioniRCH
                             ipCassaRCH = TextBoxIp.Text
                             FileIniUtils.IniWrite(percorsoFileIni, "RCH", "ip", ipCassaRCH)
                         Catch ex As Exception
-                            Scrivilogtx(" ButtonConnect_Click - epson - errore scrittura nel file ini - " & ex.ToString())
+                            ScriviLogTx(" ButtonConnect_Click - epson - errore scrittura nel file ini - " & ex.ToString())
                         End Try
                     Else
                         MessageBox.Show("Connessione non riuscita")
